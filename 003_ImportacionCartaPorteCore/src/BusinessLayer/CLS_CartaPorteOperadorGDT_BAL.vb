@@ -1,0 +1,27 @@
+Imports CartaPorteCore.BusinessLayer
+
+Namespace BusinessLayer
+
+    Public Class CLS_CartaPorteOperadorGDT_BAL
+
+        Inherits CLS_CartaPorteOperador_BAL
+
+#Region "CONSTRUCTOR"
+
+        ''' <summary>
+        ''' Inicializa instancia de la clase
+        ''' </summary>
+        ''' <remarks></remarks>
+        Public Sub New()
+
+            ' Swapping the data-access object routes every inherited base-class operation to the
+            ' GDT tables.
+            m_CartaPorteOperador_DAL = New DataLayer.CLS_CartaPorteOperadorGDT_DAL
+
+        End Sub
+
+#End Region 'CONSTRUCTOR
+
+    End Class
+
+End Namespace

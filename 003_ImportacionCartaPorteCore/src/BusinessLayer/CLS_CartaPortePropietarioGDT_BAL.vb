@@ -1,0 +1,27 @@
+Imports CartaPorteCore.BusinessLayer
+
+Namespace BusinessLayer
+
+    Public Class CLS_CartaPortePropietarioGDT_BAL
+
+        Inherits CLS_CartaPortePropietario_BAL
+
+#Region "CONSTRUCTOR"
+
+        ''' <summary>
+        ''' Inicializa instancia de la clase
+        ''' </summary>
+        ''' <remarks></remarks>
+        Public Sub New()
+
+            ' Swapping the data-access object routes every inherited base-class operation to the
+            ' GDT tables.
+            m_CartaPortePropietario_DAL = New DataLayer.CLS_CartaPortePropietarioGDT_DAL
+
+        End Sub
+
+#End Region 'CONSTRUCTOR
+
+    End Class
+
+End Namespace

@@ -1,0 +1,17 @@
+Imports CartaPorteCore.DataLayer
+
+Namespace DataLayer
+
+    ''' <summary>
+    ''' Uses the SAT copy, named as the base BookName plus "SAT".
+    ''' </summary>
+    Public Class CLS_CartaPorteGuiaIdentificacionSAT_DAL
+        Inherits CLS_CartaPorteGuiaIdentificacion_DAL
+
+        Overrides ReadOnly Property BookName As String
+            Get
+                Return MyBase.BookName & "SAT"
+            End Get
+        End Property
+    End Class
+End Namespace

@@ -1,0 +1,9 @@
+SELECT m.num_doc AS Id, m.UUIDSAT AS UUID, m.FECHASAT AS Fecha, m.SERIESAT AS Serie, m.FOLIOSAT AS Folio,
+       m.RFCEMISORSAT AS RfcEmisor, m.NOMBREEMISORSAT AS NombreEmisor, m.RFCRECEPTORSAT AS RfcReceptor, m.NOMBRERECEPTORSAT AS NombreReceptor,
+       m.TOTALSAT AS Total, m.MONEDASAT AS Moneda, m.TIPOCOMPROBANTESAT AS TipoComprobante, m.ESTATUSSAT AS Estatus, cp.Version AS VersionCartaPorte
+FROM GMAESTRASAT m
+JOIN ComplementoCartaPorteSAT cp ON cp.ComprobanteId = m.num_doc
+WHERE YEAR(m.FECHASAT) = @ANIO AND MONTH(m.FECHASAT) = @MES
+  AND (IFNULL(@RFC, '') = '' OR m.RFCEMISORSAT = @RFC OR m.RFCRECEPTORSAT = @RFC)
+  AND (@CANCELADOS = 'SI' OR IFNULL(m.ESTATUSSAT, '') <> 'CANCELADO')
+ORDER BY m.FECHASAT, m.num_doc

@@ -13,6 +13,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Public Property AssemblyName As String
         Public ReadOnly Property HeaderFields As New List(Of DataColumn)
         Public ReadOnly Property DetailFields As New List(Of DataColumn)
+        ''' <summary>The book keeps detail rows; set by AddDetail, or alone for details with no fields of their own.</summary>
+        Public Property HasDetails As Boolean
 
         Public Sub New(BookName As String, AssemblyName As String)
             Me.BookName = BookName
@@ -26,6 +28,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 
         Public Function AddDetail(Name As String, DataType As Type) As CLS_BookStructure
             DetailFields.Add(New DataColumn(Name, DataType))
+            HasDetails = True
             Return Me
         End Function
     End Class
@@ -207,7 +210,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
 
         ''' <summary>Creates the book and its tables, or adds the columns they lack. ForcedUpdate tells whether anything changed.</summary>
         Public Sub VerifyBookStruct(BookStructure As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure, ByRef ForcedUpdate As Boolean)
-            Dim detailTable = If(BookStructure.DetailFields.Count > 0, BookStructure.BookName & "_DET", "")
+            Dim detailTable = If(BookStructure.HasDetails, BookStructure.BookName & "_DET", "")
             ForcedUpdate = VerifyTable(BookStructure.BookName, BookStructure.HeaderFields, "num_doc INT AUTO_INCREMENT PRIMARY KEY, row_guid VARCHAR(40)")
             If detailTable <> "" Then ForcedUpdate = VerifyTable(detailTable, BookStructure.DetailFields, "num_det INT AUTO_INCREMENT PRIMARY KEY, num_doc INT, row_guid VARCHAR(40), parent_row_guid VARCHAR(40)") Or ForcedUpdate
             If GetId(BookStructure.BookName) = 0 Then

@@ -36,7 +36,7 @@ Public Class BookTests
         Assert.True(New CLS_Book().ChkifBookExists("CartaPorteRegimenAduaneroCCPSAT"))
         Assert.Equal({"num_doc", "row_guid", "CartaPorteId", "ComprobanteId", "RegimenAduanero"}, Columns("CartaPorteRegimenAduaneroCCPSAT"))
         ' RemolqueCCP detail rows carry only parent_row_guid, yet the book needs its detail table.
-        Assert.Contains("parent_row_guid", Columns("CartaPorteRemolqueCCPSAT_DET"))
+        Assert.Contains("parent_row_guid", Columns("CartaPorteRemolqueCCPSATDET"))
     End Sub
 
     <Fact>
@@ -61,7 +61,7 @@ Public Class BookTests
 
         Dim numDoc = CInt(header("num_doc"))
         Assert.True(numDoc > 0)
-        Assert.Equal(numDoc, CInt(SqlHelper.ExecuteScalar("SELECT num_doc FROM CartaPorteDocumentacionAduaneraSAT_DET WHERE parent_row_guid = @g",
+        Assert.Equal(numDoc, CInt(SqlHelper.ExecuteScalar("SELECT num_doc FROM CartaPorteDocumentacionAduaneraSATDET WHERE parent_row_guid = @g",
             CONFIG.SystemConnectionString, New SqlParameter("@g", guid))))
     End Sub
 

@@ -83,7 +83,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
         ' table.
         tabla = SqlHelper.ExecuteDatatable("select count(num_doc) from " & tablaName & " where EsCartaPorte=1 and CPImportado=0", CONFIG.SystemConnectionString)
         If tabla.Rows.Count > 0 Then
-            Return tabla(0)(0)
+            Return tabla.Rows(0)(0)
         Else
             Return 0
         End If
@@ -320,7 +320,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                     End If
 
                 Catch ex As Exception
-                    result.Unprocessed.Add(file("UUID").ToString)
+                    result.Unprocessed.Add(file)
 
                     'Eliminamos del datatable el registro que falló
                     Descartar(bookComplementoCartaPorte, parentDocGuid, "CpGuid")

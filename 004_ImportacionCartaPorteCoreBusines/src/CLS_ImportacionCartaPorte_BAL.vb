@@ -73,7 +73,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
 
                         ' An error result is turned into an exception so that it counts against
                         ' the retries like any other failure.
-                        If Result.ResultType = eProcessMessageType.Error Then
+                        If Result.ResultType = CLS_ImportResult_Info.eResultType.ERROR Then
                             Throw New Exception(Result.Message)
                         End If
 

@@ -26,7 +26,7 @@ Namespace BusinessLayer
 ''' Imports Carta Porte complements for the three modules. Each batch creates its own BAL objects
 ''' and datasets, so no parsed rows carry over from one batch to the next.
 ''' </summary>
-Public Class CLS_ImportacionCartaPorte_BAL
+Friend Class CLS_ImportacionCartaPorte_BAL
     Protected m_ImportacionCartaPorte_DAL As CLS_ImportacionCartaPorte_DAL
     Private bEnableEvents As Boolean = True
 
@@ -1914,7 +1914,7 @@ Public Class CLS_ImportacionCartaPorte_BAL
         If dtData.Rows.Count > 0 Then
             ' COUNT always returns one row. The value is converted implicitly to Integer on
             ' return.
-            Return dtData(0)(0)
+            Return dtData.Rows(0)(0)
         Else
             Return 0
         End If

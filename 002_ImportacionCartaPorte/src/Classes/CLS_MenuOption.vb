@@ -74,15 +74,15 @@ Namespace Classes
 					Case "CHKV"
 						ExecuteValidaNetCHK()
 					Case "ICAA"
-						PerformOptionImportacion(eModuleName.SAT)
+						PerformOptionImportacion(eModuleName.AUDITANET)
 					Case "ICAB"
-						PerformOptionImportacion(eModuleName.GestorDTA)
+						PerformOptionImportacion(eModuleName.GUARDATA)
 					Case "ICAC"
 						PerformOptionImportacion(eModuleName.ValidaNet)
 					Case "ICAD"
-						PerformOptionInsertAndValidateControlImportacion(eModuleName.SAT)
+						PerformOptionInsertAndValidateControlImportacion(eModuleName.AUDITANET)
 					Case "ICAE"
-						PerformOptionInsertAndValidateControlImportacion(eModuleName.GestorDTA)
+						PerformOptionInsertAndValidateControlImportacion(eModuleName.GUARDATA)
 					Case "ICAF"
 						PerformOptionInsertAndValidateControlImportacion(eModuleName.ValidaNet)
 					' Runs control insert/validate for all three sources, then import for all
@@ -91,45 +91,45 @@ Namespace Classes
 					' AppendAllLines creates the file if it is absent.
 					Case "ICAG"
 						Try
-							PerformOptionInsertAndValidateControlImportacion(eModuleName.SAT)
+							PerformOptionInsertAndValidateControlImportacion(eModuleName.AUDITANET)
 						Catch ex As Exception
-							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.SAT.ToString()), New String() {ex.Message})
+							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.AUDITANET.ToString()), New String() {ex.Message})
 						End Try
 
 						Try
-							PerformOptionInsertAndValidateControlImportacion(eModuleName.GestorDTA)
+							PerformOptionInsertAndValidateControlImportacion(eModuleName.GUARDATA)
 						Catch ex As Exception
-							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.SAT.ToString()), New String() {ex.Message})
+							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.AUDITANET.ToString()), New String() {ex.Message})
 						End Try
 
 						Try
 							PerformOptionInsertAndValidateControlImportacion(eModuleName.ValidaNet)
 						Catch ex As Exception
-							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.SAT.ToString()), New String() {ex.Message})
+							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.AUDITANET.ToString()), New String() {ex.Message})
 						End Try
 
 
 						Try
-							PerformOptionImportacion(eModuleName.SAT)
+							PerformOptionImportacion(eModuleName.AUDITANET)
 						Catch ex As Exception
-							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.SAT.ToString()), New String() {ex.Message})
+							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.AUDITANET.ToString()), New String() {ex.Message})
 						End Try
 
 						Try
-							PerformOptionImportacion(eModuleName.GestorDTA)
+							PerformOptionImportacion(eModuleName.GUARDATA)
 						Catch ex As Exception
-							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.SAT.ToString()), New String() {ex.Message})
+							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.AUDITANET.ToString()), New String() {ex.Message})
 						End Try
 
 						Try
 							PerformOptionImportacion(eModuleName.ValidaNet)
 						Catch ex As Exception
-							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.SAT.ToString()), New String() {ex.Message})
+							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.AUDITANET.ToString()), New String() {ex.Message})
 						End Try
 					Case "ICAH"
-						VerPrintFormat(eModuleName.SAT, ParameterList)
+						VerPrintFormat(eModuleName.AUDITANET, ParameterList)
 					Case "ICAI"
-						VerPrintFormat(eModuleName.GestorDTA, ParameterList)
+						VerPrintFormat(eModuleName.GUARDATA, ParameterList)
 					Case "ICAJ"
 						VerPrintFormat(eModuleName.ValidaNet, ParameterList)
 					Case "ICAK"
@@ -149,23 +149,23 @@ Namespace Classes
 							frm.ShowDialog()
 						End If
 					Case "ICAM"
-						VerXML(eModuleName.SAT, ParameterList)
+						VerXML(eModuleName.AUDITANET, ParameterList)
 					Case "ICAN"
-						DescargarPDF(eModuleName.SAT, ParameterList)
+						DescargarPDF(eModuleName.AUDITANET, ParameterList)
 					Case "ICAO"
-						DescargarXML(eModuleName.SAT, ParameterList)
+						DescargarXML(eModuleName.AUDITANET, ParameterList)
 					' Same two steps for SAT only. The closing message is shown whether or not
 					' either step threw.
 					Case "ICAP"
 						Try
-							PerformOptionInsertAndValidateControlImportacion(eModuleName.SAT)
+							PerformOptionInsertAndValidateControlImportacion(eModuleName.AUDITANET)
 						Catch ex As Exception
-							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.SAT.ToString()), New String() {ex.Message})
+							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.AUDITANET.ToString()), New String() {ex.Message})
 						End Try
 						Try
-							PerformOptionImportacion(eModuleName.SAT)
+							PerformOptionImportacion(eModuleName.AUDITANET)
 						Catch ex As Exception
-							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.SAT.ToString()), New String() {ex.Message})
+							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.AUDITANET.ToString()), New String() {ex.Message})
 						End Try
 						MessageBox.Show("Proceso finalizado correctamente.", "", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
@@ -173,11 +173,11 @@ Namespace Classes
 						PerformFormDatosEmpresa(Nothing)
 
 					Case "ICAR"
-						VerXML(eModuleName.GestorDTA, ParameterList)
+						VerXML(eModuleName.GUARDATA, ParameterList)
 					Case "ICAS"
-						DescargarPDF(eModuleName.GestorDTA, ParameterList)
+						DescargarPDF(eModuleName.GUARDATA, ParameterList)
 					Case "ICAT"
-						DescargarXML(eModuleName.GestorDTA, ParameterList)
+						DescargarXML(eModuleName.GUARDATA, ParameterList)
 					Case "ICAV"
 						VerXML(eModuleName.ValidaNet, ParameterList)
 					Case "ICAX"
@@ -474,9 +474,9 @@ Namespace Classes
 				' A module outside these three leaves ReportInfo as Nothing and hits the exception
 				' below.
 				Select Case Modulo
-					Case eModuleName.SAT
+					Case eModuleName.AUDITANET
 						ReportInfo = ReportBAL.GetReport("ImportacionCartaPorteSAT")
-					Case eModuleName.GestorDTA
+					Case eModuleName.GUARDATA
 						ReportInfo = ReportBAL.GetReport("ImportacionCartaPorteGDT")
 					Case eModuleName.ValidaNet
 						ReportInfo = ReportBAL.GetReport("ImportacionCartaPorteVAL")
@@ -561,9 +561,9 @@ Namespace Classes
 
 					Dim ReportInfo As LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportInfo = Nothing
 					Select Case Modulo
-						Case eModuleName.SAT
+						Case eModuleName.AUDITANET
 							ReportInfo = ReportBAL.GetReport("ImportacionCartaPorteSAT")
-						Case eModuleName.GestorDTA
+						Case eModuleName.GUARDATA
 							ReportInfo = ReportBAL.GetReport("ImportacionCartaPorteGDT")
 						Case eModuleName.ValidaNet
 							ReportInfo = ReportBAL.GetReport("ImportacionCartaPorteVAL")

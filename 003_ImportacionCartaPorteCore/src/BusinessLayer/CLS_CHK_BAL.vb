@@ -7,7 +7,7 @@ Namespace BusinessLayer
 ''' one connection set, then adds menu, ribbon and background image for the installed invoice
 ''' modules.
 ''' </summary>
-Public Class CLS_CHK_BAL
+Friend Class CLS_CHK_BAL
     Inherits LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_AssemblyStructure
 
     Protected m_ImportacionCartaPorte_DAL As DataLayer.CLS_ImportacionCartaPorte_DAL

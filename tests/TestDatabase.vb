@@ -22,10 +22,19 @@ Public Module TestDatabase
         m_Ready = True
     End Sub
 
-    Public Sub LoadConfig()
-        CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99("LORVAVEX", Folder)
+    Public Sub LoadConfig(Optional ConfigFolder As String = Nothing)
+        CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99("LORVAVEX", If(ConfigFolder, Folder))
         CONFIG.Read()
     End Sub
+
+    ''' <summary>Sets up a new, empty database Name_Suffix and points CONFIG at it (LoadConfig() points it back); returns its name.</summary>
+    Public Function Reset(Suffix As String) As String
+        Dim db = Name & "_" & Suffix
+        Shell($"mysql -uroot -e ""DROP DATABASE IF EXISTS {db}""")
+        Shell($"bash ""{Path.Combine(RepoRoot, "stubs", "db", "setup")}"" {db} ""{Path.Combine(Folder, db)}""")
+        LoadConfig(Path.Combine(Folder, db))
+        Return db
+    End Function
 
     Public Sub Shell(Command As String)
         Dim p = Process.Start(New ProcessStartInfo("bash", "-c '" & Command.Replace("'", "'\''") & "'") With {.UseShellExecute = False, .RedirectStandardError = True, .RedirectStandardOutput = True})

@@ -82,12 +82,21 @@ Public Class CLS_CHK_BAL
 
         If Not String.IsNullOrWhiteSpace(AudBookName) OrElse AudBookName IsNot Nothing Then
             items.AddRange(chkAud.GetDefaultBookStruct)
+            items.Add(New CLS_CartaPorteDocumentacionAduaneraSAT_BAL().GetBookStructure(chkAud.GetAssemblyName))
+            items.Add(New CLS_CartaPorteRegimenAduaneroCCPSAT_BAL().GetBookStructure(chkAud.GetAssemblyName))
+            items.Add(New CLS_CartaPorteRemolqueCCPSAT_BAL().GetBookStructure(chkAud.GetAssemblyName))
         End If
         If Not String.IsNullOrWhiteSpace(GDTBookName) OrElse GDTBookName IsNot Nothing Then
             items.AddRange(chkGDT.GetDefaultBookStruct)
+            items.Add(New CLS_CartaPorteDocumentacionAduaneraGDT_BAL().GetBookStructure(chkGDT.GetAssemblyName))
+            items.Add(New CLS_CartaPorteRegimenAduaneroCCPGDT_BAL().GetBookStructure(chkGDT.GetAssemblyName))
+            items.Add(New CLS_CartaPorteRemolqueCCPGDT_BAL().GetBookStructure(chkGDT.GetAssemblyName))
         End If
         If Not String.IsNullOrWhiteSpace(VALBookName) OrElse VALBookName IsNot Nothing Then
             items.AddRange(chkVAL.GetDefaultBookStruct)
+            items.Add(New CLS_CartaPorteDocumentacionAduaneraVAL_BAL().GetBookStructure(chkVAL.GetAssemblyName))
+            items.Add(New CLS_CartaPorteRegimenAduaneroCCPVAL_BAL().GetBookStructure(chkVAL.GetAssemblyName))
+            items.Add(New CLS_CartaPorteRemolqueCCPVAL_BAL().GetBookStructure(chkVAL.GetAssemblyName))
         End If
         Dim aduana As New CLS_CFDIAduanaBAL
         Dim claveprodserv As New CLS_CFDIClaveProdServBAL
@@ -280,42 +289,43 @@ Public Class CLS_CHK_BAL
         Dim oInternalSubSet As New CLS_SubSet
         Dim AssemblyNameExe As String = GetAssemblyName() & ".exe"
 
-        VerificationName(GetAssemblyName, "Carta Porte Importación")
-        ' The branch reads the result field that VerificationName just set, not its return
-        ' value. 0 means no DBNIVMEN00 row exists for this program code and option text, so
-        ' each item is created only once across runs.
+        Nivel0 = VerificationName(GetAssemblyName, "Carta Porte Importación")
+        ' The branch reads the result field that VerificationName just set; its return value,
+        ' the id of an existing item, is kept as the parent of the items below. 0 means no
+        ' DBNIVMEN00 row exists for this program code and option text, so each item is created
+        ' only once across runs.
         If result = 0 Then
             Nivel0 = oCLSMENU.CreateMenuItem(0, "Carta Porte Importación", "", GetAssemblyName)
         End If
-        VerificationName(GetAssemblyName, "Configuración")
+        Nivel1 = VerificationName(GetAssemblyName, "Configuración")
         If result = 0 Then
             Nivel1 = oCLSMENU.CreateMenuItem(Nivel0, "Configuración", "", GetAssemblyName)
         End If
-        VerificationName(GetAssemblyName, "Datos de Empresa")
+        Nivel11 = VerificationName(GetAssemblyName, "Datos de Empresa")
         If result = 0 Then
             Nivel11 = oCLSMENU.CreateMenuItem(Nivel1, "Datos de Empresa", "", GetAssemblyName)
         End If
-        VerificationName(GetAssemblyName, "Configuración Básica")
+        Nivel12 = VerificationName(GetAssemblyName, "Configuración Básica")
         If result = 0 Then
             Nivel12 = oCLSMENU.CreateMenuItem(Nivel1, "Configuración Básica", "", GetAssemblyName)
         End If
-        VerificationName(GetAssemblyName, "Operación")
+        Nivel2 = VerificationName(GetAssemblyName, "Operación")
         If result = 0 Then
             Nivel2 = oCLSMENU.CreateMenuItem(Nivel0, "Operación", "", GetAssemblyName)
         End If
-        VerificationName(GetAssemblyName, "Diaria")
+        Nivel21 = VerificationName(GetAssemblyName, "Diaria")
         If result = 0 Then
             Nivel21 = oCLSMENU.CreateMenuItem(Nivel2, "Diaria", "", GetAssemblyName)
         End If
-        VerificationName(GetAssemblyName, "Reportes")
+        Nivel3 = VerificationName(GetAssemblyName, "Reportes")
         If result = 0 Then
             Nivel3 = oCLSMENU.CreateMenuItem(Nivel0, "Reportes", "", GetAssemblyName)
         End If
-        VerificationName(GetAssemblyName, "Operativos")
+        Nivel31 = VerificationName(GetAssemblyName, "Operativos")
         If result = 0 Then
             Nivel31 = oCLSMENU.CreateMenuItem(Nivel3, "Operativos", "", GetAssemblyName)
         End If
-        VerificationName(GetAssemblyName, "Procesos")
+        Nivel4 = VerificationName(GetAssemblyName, "Procesos")
         If result = 0 Then
             Nivel4 = oCLSMENU.CreateMenuItem(Nivel0, "Procesos", "", GetAssemblyName)
         End If
@@ -368,7 +378,7 @@ Public Class CLS_CHK_BAL
         UpdateRibooName(GetAssemblyName, "Catalogos", "Catálogos")
 
 
-        VerificationVerifyRibbon(GetAssemblyName, "Importación Carta Porte")
+        page1 = VerificationVerifyRibbon(GetAssemblyName, "Importación Carta Porte")
         If result = 0 Then
             ' The page id is kept in page1 for the groups added below.
             page1 = cls_RibbonConf.RibbonAddPage("Importación Carta Porte", GetAssemblyName)
@@ -384,13 +394,13 @@ Public Class CLS_CHK_BAL
         End If
 
 
-        VerificationVerifyRibbon(GetAssemblyName, "Reportes")
+        grupoId2 = VerificationVerifyRibbon(GetAssemblyName, "Reportes")
         If result = 0 Then
             ' The report items below are collected into this list and added to this group in
             ' one call at the end.
             grupoId2 = cls_RibbonConf.RibbonAddGroup(page1, 1, "Reportes", GetAssemblyName)
-            ribbonItems = New List(Of String)
         End If
+        ribbonItems = New List(Of String)
 
         VerificationVerifyRibbon(GetAssemblyName, "Carta Porte Importados SAT")
         If result = 0 Then

@@ -4,27 +4,12 @@ using System.Windows.Forms;
 using DevExpress.XtraSplashScreen;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
-using LORVAVEX.MINETRA.CFDI;
-using LORVAVEX.MINETRA.CFDI.SAT;
-using LORVAVEX.MINETRA.Core.Facturak;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.Base;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.Facturak;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.Utilities;
-using LORVAVEX.MINETRA.CoreFoundationOLD;
-using LORVAVEX.MINETRA.CoreFoundationOLD.Core.EntityObjects.Facturak;
-using LORVAVEX.MINETRA.DataAccess;
-using LORVAVEX.MINETRA.GlobalVariablesOLD;
-using LORVAVEX.MINETRA.Security;
 using LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos;
-using LORVAVEX.MINETRA.WinForms.Forms;
-using LORVAVEX.NETParadigm.Layer2Deimos;
-using LORVAVEX.NETParadigm.Layer2Deimos.Business;
-using LORVAVEX.NETParadigm.Layer2Deimos.Models;
-using LORVAVEX.NETParadigm.Layer3Petunia;
 
 namespace LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms
 {

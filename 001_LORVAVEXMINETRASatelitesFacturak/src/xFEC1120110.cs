@@ -5,12 +5,6 @@ namespace LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms
     using System.Diagnostics;
     using System.Runtime.CompilerServices;
     using System.Windows.Forms;
-    using LORVAVEX.MINETRA.CFd.Lib.Comprobante.XmlClasses;
-    using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.Tabla;
-    using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Tabla;
-    using LORVAVEX.MINETRA.Framework.Common;
-    using DevExpress.XtraPrinting;
-    using DevExpress.XtraReports.UI;
     using System.Xml.Serialization;
 
     public partial class xFEC1120110 : LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm

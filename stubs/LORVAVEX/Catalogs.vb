@@ -1,7 +1,11 @@
 ' Stand-in for the LORVAVEX invoicing satellite's SAT catalogs (CFDI and foreign-trade "CCE"
-' catalogs) and its QR code book: each one describes its book, created by the verification.
+' catalogs) and its QR code book: each one describes its book, created by the verification. The
+' QR code of an invoice is built with the QRCoder package and stored in that book.
+Imports System.Globalization
 Imports System.Text.RegularExpressions
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
+Imports LORVAVEX.PROCNASA.DataAccess
+Imports QRCoder
 
 Namespace LORVAVEX.MINETRA.Satelites.Facturak.Business
 
@@ -123,6 +127,26 @@ Namespace LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
         Public Function GetBookStructure(AssemblyName As String) As CLS_BookStructure
             Return New CLS_BookStructure("eFact_QRCode", AssemblyName).AddHeader("IdBook", GetType(Integer)).AddHeader("IdDocumento", GetType(Integer)).
                 AddHeader("UUID", GetType(String)).AddHeader("CadenaQR", GetType(String)).AddHeader("QRCode", GetType(Byte()))
+        End Function
+
+        ''' <summary>Stores for document Id of book BookId the PNG of the SAT verification QR: the
+        ''' invoice's UUID, the receiver's RFC, the total and the last 8 characters of the seal.</summary>
+        Public Sub BuildAndInsertQRCode(BookId As Integer, Id As Integer, Total As Double, TipoCambio As Double, VersionCFDI As String,
+                                        SelloCFDI As String, RFCReceptor As String, UUID As String, PixelsPerModule As Integer)
+            Dim cadena = String.Format(CultureInfo.InvariantCulture, "https://verificacfdi.facturaelectronica.sat.gob.mx/default.aspx?id={0}&rr={1}&tt={2:0.000000}&fe={3}",
+                UUID, RFCReceptor, Total, SelloCFDI.Substring(Math.Max(0, SelloCFDI.Length - 8)))
+            Dim png = New PngByteQRCode(New QRCodeGenerator().CreateQrCode(cadena, QRCodeGenerator.ECCLevel.M)).GetGraphic(PixelsPerModule)
+            SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO `{0}` (row_guid, IdBook, IdDocumento, UUID, CadenaQR, QRCode) VALUES (UUID(), @book, @id, @uuid, @cadena, @png)", TableName()),
+                LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString, SqlArg("@book", BookId), SqlArg("@id", Id), SqlArg("@uuid", UUID), SqlArg("@cadena", cadena), SqlArg("@png", png))
+        End Sub
+
+        Public Sub DeleteQRCode(BookId As Integer, Id As Integer)
+            SqlHelper.ExecuteNonQuery(String.Format("DELETE FROM `{0}` WHERE IdBook = @book AND IdDocumento = @id", TableName()),
+                LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString, SqlArg("@book", BookId), SqlArg("@id", Id))
+        End Sub
+
+        Private Shared Function TableName() As String
+            Return New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName("eFact_QRCode")
         End Function
     End Class
 

@@ -15,6 +15,12 @@ Namespace Classes
 			End Get
 		End Property
 
+		''' <summary>The option runs with its parameters (a UUID, "[ProjectId=N]") as a menu option.</summary>
+		Protected Overrides Sub MenuOptions(OptionKey As String)
+			Dim MenuOption As New CLS_MenuOption(OptionKey & " " & String.Join(" ", ParameterList))
+			MenuOption.PerformOption()
+		End Sub
+
 	End Class
 
 End Namespace

@@ -22,6 +22,8 @@ Namespace LORVAVEX.PROCNASA.Clases
             If Not _Transactions.TryGetValue(cs, tx) Then
                 Dim conn As New MySqlConnection(cs)
                 conn.Open()
+                ' MariaDB commits implicitly on CREATE/ALTER; with autocommit off the statements after one stay in a transaction.
+                Call New MySqlCommand("SET autocommit = 0", conn).ExecuteNonQuery()
                 tx = conn.BeginTransaction()
                 _Transactions.Add(cs, tx)
             End If

@@ -43,7 +43,7 @@ Namespace Classes
 			Try
 
 
-				Dim LogPath As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "\Temp")
+				Dim LogPath As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Temp")
 				If Directory.Exists(LogPath) = False Then
 					Directory.CreateDirectory(LogPath)
 				End If

@@ -502,19 +502,19 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                         Dim relationedDocuments = myCPDataSet.HeaderTable.Select($"CpGuid='{myMercanciasDataSet.HeaderTable.Rows(i).Item("parentCpGuid")}'")
                         myMercanciasDataSet.HeaderTable.Rows(i).Item("CartaPorteId") = relationedDocuments(0).Item("num_doc")
                         'Pedimentos
-                        Dim myPedimentosRows = myPedimentosDataSet.HeaderTable.Select($"parentCpGuid='{myMercanciasDataSet.HeaderTable.Rows(i).Item("row_guid")}'")
+                        Dim myPedimentosRows = myPedimentosDataSet.HeaderTable.Select($"row_guid='{myMercanciasDataSet.HeaderTable.Rows(i).Item("row_guid")}'")
                         If myPedimentosRows.Length > 0 Then
                             myMercanciasDataSet.HeaderTable.Rows(i).Item("PedimentosId") = myPedimentosRows(0).Item("num_doc")
                         End If
 
                         'Guia Identificacion
-                        Dim myGuiaIdentificacionRows = myGuiaIdentificacionDataSet.HeaderTable.Select($"parentCpGuid='{myMercanciasDataSet.HeaderTable.Rows(i).Item("row_guid")}'")
+                        Dim myGuiaIdentificacionRows = myGuiaIdentificacionDataSet.HeaderTable.Select($"row_guid='{myMercanciasDataSet.HeaderTable.Rows(i).Item("row_guid")}'")
                         If myGuiaIdentificacionRows.Length > 0 Then
                             myMercanciasDataSet.HeaderTable.Rows(i).Item("GuiasIdentificacionId") = myGuiaIdentificacionRows(0).Item("num_doc")
                         End If
 
                         'Doc Aduanera
-                        Dim myDocumentacionAduaneraRows = myDocumentacionAduaneraDataSet.HeaderTable.Select($"parentCpGuid='{myMercanciasDataSet.HeaderTable.Rows(i).Item("row_guid")}'")
+                        Dim myDocumentacionAduaneraRows = myDocumentacionAduaneraDataSet.HeaderTable.Select($"row_guid='{myMercanciasDataSet.HeaderTable.Rows(i).Item("row_guid")}'")
                         If myDocumentacionAduaneraRows.Length > 0 Then
                             myMercanciasDataSet.HeaderTable.Rows(i).Item("DocumentacionAduanerasId") = myDocumentacionAduaneraRows(0).Item("num_doc")
                         End If

@@ -35,7 +35,7 @@ Friend Module ImportSetup
 End Module
 
 ''' <summary>A host runs ICAD and ICAA through 003's CLS_Execute on AUDITANET invoices (Carta Porte 1.0 and 2.0,
-''' one without the complement, one malformed).</summary>
+''' one without the complement, one malformed, one 3.1 that 003 does not read).</summary>
 Public Class ExecuteImportTests
     Implements IDisposable
 
@@ -51,12 +51,12 @@ Public Class ExecuteImportTests
     Public Sub IcadRegistersAndIcaaImports()
         Dim folder = NewDatabase("imp")
         Call New CLS_AuditaNet().ExecuteAssemblyBookStructure()
-        AddInvoices("GMAESTRASAT (UUIDSAT, XMLSAT, TIPOCOMPROBANTESAT)", "cp10_autotransporte", "cp20_maritimo", "sin_cartaporte", "malformado")
+        AddInvoices("GMAESTRASAT (UUIDSAT, XMLSAT, TIPOCOMPROBANTESAT)", "cp10_autotransporte", "cp20_maritimo", "sin_cartaporte", "malformado", "cp31_ferroviario")
 
         Dim r = New CLS_Execute().ExecuteOption("1", "ADMIN ADMIN ICAD", folder)
         Assert.True(r.OK, r.Description)
-        Assert.Equal("10=10,20=10,00=00,99=10", Value("SELECT GROUP_CONCAT(CONCAT(RIGHT(UUID, 2), '=', EsCartaPorte + 0, CPImportado + 0) ORDER BY num_doc) FROM ControlImportacionSAT"))
-        Assert.Equal(3, New CLS_ImportacionCartaPorte_BAL().getCantFaltxImport(eModuleName.AUDITANET))
+        Assert.Equal("10=10,20=10,00=00,99=10,31=10", Value("SELECT GROUP_CONCAT(CONCAT(RIGHT(UUID, 2), '=', EsCartaPorte + 0, CPImportado + 0) ORDER BY num_doc) FROM ControlImportacionSAT"))
+        Assert.Equal(4, New CLS_ImportacionCartaPorte_BAL().getCantFaltxImport(eModuleName.AUDITANET))
 
         Dim log = Path.Combine(folder, "Temp", "BitacoraAUDITANET.txt")
         If File.Exists(log) Then File.Delete(log)
@@ -74,11 +74,11 @@ Public Class ExecuteImportTests
         Assert.Equal("2.0 BUQUE PACIFICO MSCU1234567", Value("SELECT CONCAT_WS(' ', c.Version, t.NombreEmbarcacion, d.MatriculaContenedor) FROM CartaPorteTransporteMaritimoSAT t " &
                                                           "JOIN ComplementoCartaPorteSAT c ON c.num_doc = t.CartaPorteId JOIN CartaPorteTransporteMaritimoSATDET d ON d.parent_row_guid = t.row_guid"))
 
-        ' Imported: 1.0 and 2.0; the malformed one stays pending, and the log tells its failed passes.
-        Assert.Equal("10=11,20=11,00=00,99=10", Value("SELECT GROUP_CONCAT(CONCAT(RIGHT(UUID, 2), '=', EsCartaPorte + 0, CPImportado + 0) ORDER BY num_doc) FROM ControlImportacionSAT"))
-        Assert.Equal(1, New CLS_ImportacionCartaPorte_BAL().getCantFaltxImport(eModuleName.AUDITANET))
+        ' Imported: 1.0 and 2.0; the malformed and the 3.1 stay pending, and the log tells their failed passes.
+        Assert.Equal("10=11,20=11,00=00,99=10,31=10", Value("SELECT GROUP_CONCAT(CONCAT(RIGHT(UUID, 2), '=', EsCartaPorte + 0, CPImportado + 0) ORDER BY num_doc) FROM ControlImportacionSAT"))
+        Assert.Equal(2, New CLS_ImportacionCartaPorte_BAL().getCantFaltxImport(eModuleName.AUDITANET))
         Dim text = File.ReadAllText(log)
-        Assert.Contains("Registros: 3" & vbCrLf & "Mensage: " & vbCrLf & "No Procesados: 1", text)
+        Assert.Contains("Registros: 4" & vbCrLf & "Mensage: " & vbCrLf & "No Procesados: 2", text)
         Assert.Contains("Reintentos restantes: 1", text)
     End Sub
 

@@ -1567,9 +1567,9 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                                                            ' invoice to Unprocessed and discards its rows.
                                                            objCartaPorte = bllCartaPorte.GetCartaPorte(dr("CFDXML").ToString())
                                                            If objCartaPorte Is Nothing Then Throw New Exception("No se encontró el complemento Carta Porte")
-                                                           ' An invoice with a blank version, or a version
-                                                           ' other than 1.0 and 2.0 in the Select below,
-                                                           ' produces no rows and raises no error. It is not
+                                                           ' An invoice with a blank version produces no rows
+                                                           ' and raises no error (a version other than 1.0 and
+                                                           ' 2.0 fails in the Select below). It is not
                                                            ' added to Unprocessed, and the progress event still
                                                            ' fires for it.
                                                            If Not String.IsNullOrWhiteSpace(objCartaPorte.Version) Then
@@ -1606,6 +1606,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                                                                        ParseToDataTableOperador20(bdsCartaPorteOperador, objCartaPorte.CartaPorte20, ComprobanteId, ComprobanteGuid)
                                                                        ParseToDataTableNotificado20(bdsCartaPorteNotificado, objCartaPorte.CartaPorte20, ComprobanteId, ComprobanteGuid)
                                                                        ParseToDataTableArrendatario20(bdsCartaPorteArrendatario, objCartaPorte.CartaPorte20, ComprobanteId, ComprobanteGuid)
+                                                                   Case Else : Throw New Exception("Versión de Carta Porte no soportada: " & objCartaPorte.Version)
                                                                End Select
 
                                                            End If

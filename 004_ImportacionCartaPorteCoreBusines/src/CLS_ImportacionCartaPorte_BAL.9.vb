@@ -160,6 +160,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                     m_CartaPorteArrendatario_BAL = New CLS_CartaPorteArrendatarioGDT_BAL
                     m_CartaPortePedimento_BAL = New CLS_CartaPortePedimentoGDT_BAL
                     m_CartaPorteGuiaIdentificacion_BAL = New CLS_CartaPorteGuiaIdentificacionGDT_BAL
+                    m_CartaPorteDocumentacionAduanera_BAL = New CLS_CartaPorteDocumentacionAduaneraGDT_BAL
 
                 Case General.CLS_Enumeradores.eModuleName.VALIDANET
                     m_ComplementoCartaPorte_BAL = New CLS_ComplementoCartaPorteVAL_BAL
@@ -176,6 +177,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                     m_CartaPorteArrendatario_BAL = New CLS_CartaPorteArrendatarioVAL_BAL
                     m_CartaPortePedimento_BAL = New CLS_CartaPortePedimentoVAL_BAL
                     m_CartaPorteGuiaIdentificacion_BAL = New CLS_CartaPorteGuiaIdentificacionVAL_BAL
+                    m_CartaPorteDocumentacionAduanera_BAL = New CLS_CartaPorteDocumentacionAduaneraVAL_BAL
 
                 ' Any other module throws here. The outer Catch then reports ERROR with an
                 ' empty message.
@@ -352,6 +354,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
             ' These are three separate appends to Bitacora<Modulo>.txt under Me.Directorio,
             ' each starting on a new line. For example, two failed files produce the line "No
             ' Procesados: 2".
+            IO.Directory.CreateDirectory(Me.Directorio)
             IO.File.AppendAllText(Me.Directorio & String.Format("\Bitacora{0}.txt", Modulo.ToString), vbNewLine & "Registros: " & result.TotalRegisters.ToString)
             IO.File.AppendAllText(Me.Directorio & String.Format("\Bitacora{0}.txt", Modulo.ToString), vbNewLine & "Mensage: " & result.Message)
             IO.File.AppendAllText(Me.Directorio & String.Format("\Bitacora{0}.txt", Modulo.ToString), vbNewLine & "No Procesados: " & result.Unprocessed.Count.ToString)

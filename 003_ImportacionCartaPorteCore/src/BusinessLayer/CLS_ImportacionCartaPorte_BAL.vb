@@ -2122,6 +2122,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
             Next
             ' TotalRegisters is never set in this method, so this log line shows whatever value
             ' the result object starts with.
+            IO.Directory.CreateDirectory(Directorio)
             IO.File.AppendAllText(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), vbNewLine + "Registros: " + oResult.TotalRegisters.ToString())
             IO.File.AppendAllText(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), vbNewLine + "Mensage: " + oResult.Message)
             IO.File.AppendAllText(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), vbNewLine + "No Procesados: " + oResult.Unprocessed.Count.ToString())

@@ -41,19 +41,21 @@ Public Class ComprobanteTests
         Assert.Equal("", m_DAL.GetXMLComprobante("00000000-0000-0000-0000-000000000000", Modulo))
     End Sub
 
-    ''' <summary>The path of DescargarPDF: QR code stored, report exported to a PDF naming the invoice id, QR code removed.</summary>
+    ''' <summary>The path of DescargarPDF for a VAL invoice (ICAX): QR code stored under 97, the book id the VAL report's QR procedure reads,
+    ''' report exported to a PDF naming the invoice id, QR code removed.</summary>
     <Fact>
     Public Sub PdfOfAnInvoiceWithItsQRCode()
         Dim forced As Boolean
         Call New CLS_Book().VerifyBookStruct(New CLS_QRCodeBAL().GetBookStructure("ImportacionCartaPorte"), forced)
+        Call New ImportacionCartaPorteCore.BusinessLayer.CLS_ValidaNet().GetQRCode()
         Const UUID = "A1B2C3D4-3100-4E5F-8A9B-0C1D2E3F4A31"
         InsertInvoice("eFact_ReceivedCFD", "UUID", "CFDXML", "cp31_ferroviario.xml", UUID)
         Dim c = m_DAL.GetComprobante(UUID, CLS_Enumeradores.eModuleName.VALIDANET)
         Dim QR As New CLS_QRCodeBAL
-        Dim qrRow = Function() SqlHelper.ExecuteDatatable("SELECT CadenaQR, QRCode FROM eFact_QRCode WHERE IdBook = 99 AND IdDocumento = @id",
+        Dim qrRow = Function() SqlHelper.ExecuteDatatable("CALL USP_GetQRCodeVAL(@id)",
                                                           CONFIG.SystemConnectionString, New SqlParameter("@id", c.ID))
 
-        QR.BuildAndInsertQRCode(99, c.ID, c.Total, c.TipoDeCambio, c.VersionCFDI, c.SelloCFDI, c.RFCReceptor, c.uuid, 2)
+        QR.BuildAndInsertQRCode(97, c.ID, c.Total, c.TipoDeCambio, c.VersionCFDI, c.SelloCFDI, c.RFCReceptor, c.uuid, 2)
         Dim row = qrRow().Rows(0)
         Assert.Contains("?id=" & UUID & "&rr=ACN101010VW3&tt=2320.000000&fe=RkQzMQ==", row("CadenaQR").ToString())
         Assert.Equal(New Byte() {&H89, &H50, &H4E, &H47}, CType(row("QRCode"), Byte()).Take(4).ToArray())
@@ -66,7 +68,7 @@ Public Class ComprobanteTests
         TestDatabase.Shell($"pdftotext ""{pdf}"" ""{pdf}.txt""")
         Assert.Contains("@IDMAESTRA = " & c.ID, File.ReadAllText(pdf & ".txt"))
 
-        QR.DeleteQRCode(99, c.ID)
+        QR.DeleteQRCode(97, c.ID)
         Assert.Equal(0, qrRow().Rows.Count)
     End Sub
 End Class

@@ -464,6 +464,7 @@ Namespace Classes
 				' A UUID in canonical text form is 32 hex digits plus 4 hyphens, 36 characters.
 				If UUID.Length < 36 Or UUID.Length > 36 Then
 					MessageBox.Show(String.Format("El UUID: {0} No Contiene 36 carateres.", UUID))
+					Return
 				End If
 				Dim ComprobanteBAL As New CLS_Comprobante_BAL
 				ComprobanteBAL.ConnectionString = CONFIG.SystemConnectionString
@@ -494,10 +495,10 @@ Namespace Classes
 				Parameters.Add(id)
 				Dim QR As New CLS_QRCodeBAL
 
-				' The QR code is built only when the comprobante carries a non-blank SelloCFDI.
+				' The QR code is built only when the comprobante carries a non-blank SelloCFDI, under the book id the module's USP_GetQRCode reads (SAT 99, GDT 98, VAL 97).
 				If Not IsNothing(Comprobante) Then
 					If Not String.IsNullOrWhiteSpace(Comprobante.SelloCFDI) Then
-						QR.BuildAndInsertQRCode(99, Comprobante.ID, Comprobante.Total, Comprobante.TipoDeCambio,
+						QR.BuildAndInsertQRCode(100 - Modulo, Comprobante.ID, Comprobante.Total, Comprobante.TipoDeCambio,
 										  Comprobante.VersionCFDI, Comprobante.SelloCFDI, Comprobante.RFCReceptor, Comprobante.uuid, 2)
 					End If
 				End If
@@ -506,7 +507,7 @@ Namespace Classes
 
 				ReporteBAL.PerformReport(ReportInfo.Id, Parameters, 0)
 
-				QR.DeleteQRCode(98, Comprobante.ID)
+				QR.DeleteQRCode(100 - Modulo, Comprobante.ID)
 
 			End If
 		End Sub
@@ -542,6 +543,7 @@ Namespace Classes
 
 				If UUID.Length < 36 Or UUID.Length > 36 Then
 					MessageBox.Show(String.Format("El UUID: {0} No Contiene 36 carateres.", UUID))
+					Return
 				End If
 
 				Dim filepath As String
@@ -585,7 +587,7 @@ Namespace Classes
 
 					If Not IsNothing(Comprobante) Then
 						If Not String.IsNullOrWhiteSpace(Comprobante.SelloCFDI) Then
-							QR.BuildAndInsertQRCode(99, Comprobante.ID, Comprobante.Total, Comprobante.TipoDeCambio,
+							QR.BuildAndInsertQRCode(100 - Modulo, Comprobante.ID, Comprobante.Total, Comprobante.TipoDeCambio,
 												Comprobante.VersionCFDI, Comprobante.SelloCFDI, Comprobante.RFCReceptor, Comprobante.uuid, 2)
 						End If
 					End If
@@ -596,7 +598,7 @@ Namespace Classes
 					rpt.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, filepath)
 					rpt.Dispose()
 
-					QR.DeleteQRCode(98, Comprobante.ID)
+					QR.DeleteQRCode(100 - Modulo, Comprobante.ID)
 
 					MessageBox.Show(String.Format("PDF exportado correctamente{0}{1}", vbNewLine, filepath), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
 

@@ -2,20 +2,23 @@ Imports System.Data.SqlClient
 Imports System.IO
 Imports ImportacionCartaPorteCore.DataLayer
 Imports ImportacionCartaPorteCore.General
-Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
-Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
-Imports LORVAVEX.MINETRA.WinForms.Common
 Imports LORVAVEX.PROCNASA.DataAccess
 Imports LORVAVEX.PROCNASA.GLOBAL
 
 ''' <summary>One invoice by UUID (ICAM…ICAX): its XML and header from the module's master book, its QR code and its PDF.</summary>
 Public Class ComprobanteTests
+    Implements IDisposable
+
     Private ReadOnly m_DAL As New CLS_Comprobante_DAL
 
     Public Sub New()
         TestDatabase.Ensure()
         TestDatabase.Shell($"mysql -uroot {TestDatabase.Name} < ""{Path.Combine(TestDatabase.RepoRoot, "stubs", "db", "modules.sql")}""")
         m_DAL.ConnectionString = CONFIG.SystemConnectionString
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TestDatabase.LoadConfig()
     End Sub
 
     ''' <summary>Stores a sample invoice in a master table as the module would; returns its num_doc.</summary>
@@ -41,34 +44,59 @@ Public Class ComprobanteTests
         Assert.Equal("", m_DAL.GetXMLComprobante("00000000-0000-0000-0000-000000000000", Modulo))
     End Sub
 
-    ''' <summary>The path of DescargarPDF for a VAL invoice (ICAX): QR code stored under 97, the book id the VAL report's QR procedure reads,
-    ''' report exported to a PDF naming the invoice id, QR code removed.</summary>
+    ''' <summary>Runs the launch line on a window thread; each window the option opens is handed to OnWindow, then closed.</summary>
+    Private Shared Sub RunShowing(Folder As String, Line As String, OnWindow As Action(Of Windows.Forms.Form))
+        Dim ui As New Threading.Thread(
+            Sub()
+                Using timer As New Windows.Forms.Timer With {.Interval = 200}
+                    AddHandler timer.Tick,
+                        Sub()
+                            For Each open In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToList()
+                                OnWindow(open)
+                                open.Close()
+                            Next
+                        End Sub
+                    timer.Start()
+                    Call New ImportacionCartaPorte.Classes.CLS_MenuExecute().ExecuteOption(Nothing, Line, Folder)
+                End Using
+            End Sub)
+        ui.SetApartmentState(Threading.ApartmentState.STA)
+        ui.Start()
+        Assert.True(ui.Join(60000), Line & ": a window did not close")
+    End Sub
+
+    ''' <summary>ICAI and ICAS from the launch line (CLS_MenuOption.VerPrintFormat, DescargarPDF) on a GUARDATA invoice: while the
+    ''' printed format is shown, the GDT report's QR procedure finds the invoice's QR code; the PDF names the invoice; no QR row is left.</summary>
     <Fact>
-    Public Sub PdfOfAnInvoiceWithItsQRCode()
-        Dim forced As Boolean
-        Call New CLS_Book().VerifyBookStruct(New CLS_QRCodeBAL().GetBookStructure("ImportacionCartaPorte"), forced)
-        Call New ImportacionCartaPorteCore.BusinessLayer.CLS_ValidaNet().GetQRCode()
-        Const UUID = "A1B2C3D4-3100-4E5F-8A9B-0C1D2E3F4A31"
-        InsertInvoice("eFact_ReceivedCFD", "UUID", "CFDXML", "cp31_ferroviario.xml", UUID)
-        Dim c = m_DAL.GetComprobante(UUID, CLS_Enumeradores.eModuleName.VALIDANET)
-        Dim QR As New CLS_QRCodeBAL
-        Dim qrRow = Function() SqlHelper.ExecuteDatatable("CALL USP_GetQRCodeVAL(@id)",
-                                                          CONFIG.SystemConnectionString, New SqlParameter("@id", c.ID))
+    Public Sub PrintFormatAndPdfOfAGuardataInvoice()
+        Dim folder = NewDatabase("qr")
+        Call New ImportacionCartaPorteCore.BusinessLayer.CLS_Guardata().ExecuteAssemblyBookStructure()
+        AddInvoices("GMAESTRA (UUID, XML, TIPOCOMPROBANTE)", "cp20_maritimo")
+        Const UUID = "A1B2C3D4-2000-4E5F-8A9B-0C1D2E3F4A20"
+        Dim id = Value("SELECT num_doc FROM GMAESTRA")
 
-        QR.BuildAndInsertQRCode(97, c.ID, c.Total, c.TipoDeCambio, c.VersionCFDI, c.SelloCFDI, c.RFCReceptor, c.uuid, 2)
-        Dim row = qrRow().Rows(0)
-        Assert.Contains("?id=" & UUID & "&rr=ACN101010VW3&tt=2320.000000&fe=RkQzMQ==", row("CadenaQR").ToString())
-        Assert.Equal(New Byte() {&H89, &H50, &H4E, &H47}, CType(row("QRCode"), Byte()).Take(4).ToArray())
+        Dim shown As DataTable = Nothing
+        RunShowing(folder, "ADMIN ADMIN ICAI " & UUID,
+                   Sub(preview) shown = SqlHelper.ExecuteDatatable("CALL USP_GetQRCodeGDT(@id)", CONFIG.SystemConnectionString, New SqlParameter("@id", id)))
+        Assert.Equal(1, shown.Rows.Count)
+        Assert.Contains("?id=" & UUID & "&rr=IMP060606IJ6&tt=58000.000000&fe=RkQyMA==", shown.Rows(0)("CadenaQR").ToString())
+        Assert.Equal(New Byte() {&H89, &H50, &H4E, &H47}, CType(shown.Rows(0)("QRCode"), Byte()).Take(4).ToArray())
+        Assert.Equal("0", Value("SELECT COUNT(*) FROM eFact_QRCode"))
 
-        Dim pdf = Path.Combine(TestDatabase.Folder, UUID & ".PDF")
-        Using rpt = CLS_Report.LoadRPT(Path.Combine(TestDatabase.RepoRoot, "003_ImportacionCartaPorteCore", "src", "Resources", "Rpt_ComplementoCartaPorteVALV1.rpt"),
-                                       New Hashtable From {{"@IDMAESTRA", c.ID.ToString()}})
-            rpt.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, pdf)
-        End Using
+        ' The save dialog is given a file in the test's folder; the program names the PDF after the UUID there.
+        Dim message As String = Nothing
+        RunShowing(folder, "ADMIN ADMIN ICAS " & UUID,
+                   Sub(window)
+                       Dim controls = window.Controls.Cast(Of Windows.Forms.Control)()
+                       Dim save = controls.OfType(Of Windows.Forms.Button)().FirstOrDefault(Function(b) b.Text = "Save")
+                       If save Is Nothing Then message = window.Text : Return
+                       controls.OfType(Of Windows.Forms.ComboBox)().First(Function(c) c.Text = "Save Here").Text = Path.Combine(folder, "elegido.PDF")
+                       save.PerformClick()
+                   End Sub)
+        Dim pdf = Path.Combine(folder, UUID & ".PDF")
+        Assert.Equal("Información", message)
         TestDatabase.Shell($"pdftotext ""{pdf}"" ""{pdf}.txt""")
-        Assert.Contains("@IDMAESTRA = " & c.ID, File.ReadAllText(pdf & ".txt"))
-
-        QR.DeleteQRCode(97, c.ID)
-        Assert.Equal(0, qrRow().Rows.Count)
+        Assert.Contains("@IDMAESTRA = " & id, File.ReadAllText(pdf & ".txt"))
+        Assert.Equal("0", Value("SELECT COUNT(*) FROM eFact_QRCode"))
     End Sub
 End Class

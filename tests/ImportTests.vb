@@ -69,6 +69,10 @@ Public Class ExecuteImportTests
         Assert.Equal("1.0 Tarimas de madera 1450.000 50,2.0 Fertilizante granulado 19800.000 400",
                      Value("SELECT GROUP_CONCAT(CONCAT_WS(' ', c.Version, m.Descripcion, m.DetPesoNeto, d.CantidadTransporta) ORDER BY m.num_doc) FROM CartaPorteMercanciaSAT m " &
                            "JOIN ComplementoCartaPorteSAT c ON c.num_doc = m.CartaPorteId JOIN CartaPorteMercanciaSATDET d ON d.parent_row_guid = m.row_guid"))
+        ' The 2.0 goods item points at its pedimento and identification guide.
+        Assert.Equal("Fertilizante granulado 23  48  3009  3001234 GUIA200000001", Value("SELECT CONCAT_WS(' ', m.Descripcion, pd.Pedimento, gd.NumeroGuiaIdentificacion) FROM CartaPorteMercanciaSAT m " &
+                     "JOIN CartaPortePedimentosSAT p ON p.num_doc = m.PedimentosId JOIN CartaPortePedimentosSATDET pd ON pd.parent_row_guid = p.row_guid " &
+                     "JOIN CartaPorteGuiasIdentificacionSAT g ON g.num_doc = m.GuiasIdentificacionId JOIN CartaPorteGuiasIdentificacionSATDET gd ON gd.parent_row_guid = g.row_guid"))
         Assert.Equal("1.0 NLA1234 CTR004 RMQ5678", Value("SELECT CONCAT_WS(' ', c.Version, a.PlacaVM, d.SubTipoRemolque, d.Placa) FROM CartaPorteAutoTransporteFederalSAT a " &
                                                         "JOIN ComplementoCartaPorteSAT c ON c.num_doc = a.CartaPorteId JOIN CartaPorteAutoTransporteFederalSATDET d ON d.parent_row_guid = a.row_guid"))
         Assert.Equal("2.0 BUQUE PACIFICO MSCU1234567", Value("SELECT CONCAT_WS(' ', c.Version, t.NombreEmbarcacion, d.MatriculaContenedor) FROM CartaPorteTransporteMaritimoSAT t " &

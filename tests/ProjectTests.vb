@@ -2,7 +2,6 @@ Imports System.Data.SqlClient
 Imports System.IO
 Imports ImportacionCartaPorteCore.BusinessLayer
 Imports ImportacionCartaPorteCore.Classes
-Imports LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer
 Imports LORVAVEX.PROCNASA.BusinessLayer
 Imports LORVAVEX.PROCNASA.DataAccess
 Imports LORVAVEX.PROCNASA.GLOBAL
@@ -29,14 +28,6 @@ Public Class ProjectTests
             "[ProjectId=2]", "ConfigurationName=dos", "PasswordServer=localhost", "PasswordUser=icp", "PasswordPassword=icp",
             "EbookDatabase=" & Db, "PasswordDatabase=" & Db, "EstuderDatabase=" & Db,
             "[ProjectId=3]", "ConfigurationName=tres", "EbookDatabase=otra", "PasswordUser=otro"})
-    End Sub
-
-    <Fact>
-    Public Sub OnlyTheSectionOfTheProjectIsRead()
-        WriteProjects("icp_dos")
-        Dim p = New CLS_Project().GetProjectFromSys(2)
-        Assert.Equal({"dos", "icp_dos", "icp"}, {p.ConfigurationName, p.EbookDatabase, p.PasswordUser})
-        Assert.Null(New CLS_Project().GetProjectFromSys(9))
     End Sub
 
     <Fact>

@@ -495,10 +495,10 @@ Namespace Classes
 				Parameters.Add(id)
 				Dim QR As New CLS_QRCodeBAL
 
-				' The QR code is built only when the comprobante carries a non-blank SelloCFDI.
+				' The QR code is built only when the comprobante carries a non-blank SelloCFDI, under the book id the module's USP_GetQRCode reads (SAT 99, GDT 98, VAL 97).
 				If Not IsNothing(Comprobante) Then
 					If Not String.IsNullOrWhiteSpace(Comprobante.SelloCFDI) Then
-						QR.BuildAndInsertQRCode(99, Comprobante.ID, Comprobante.Total, Comprobante.TipoDeCambio,
+						QR.BuildAndInsertQRCode(100 - Modulo, Comprobante.ID, Comprobante.Total, Comprobante.TipoDeCambio,
 										  Comprobante.VersionCFDI, Comprobante.SelloCFDI, Comprobante.RFCReceptor, Comprobante.uuid, 2)
 					End If
 				End If
@@ -507,7 +507,7 @@ Namespace Classes
 
 				ReporteBAL.PerformReport(ReportInfo.Id, Parameters, 0)
 
-				QR.DeleteQRCode(99, Comprobante.ID)
+				QR.DeleteQRCode(100 - Modulo, Comprobante.ID)
 
 			End If
 		End Sub
@@ -587,7 +587,7 @@ Namespace Classes
 
 					If Not IsNothing(Comprobante) Then
 						If Not String.IsNullOrWhiteSpace(Comprobante.SelloCFDI) Then
-							QR.BuildAndInsertQRCode(99, Comprobante.ID, Comprobante.Total, Comprobante.TipoDeCambio,
+							QR.BuildAndInsertQRCode(100 - Modulo, Comprobante.ID, Comprobante.Total, Comprobante.TipoDeCambio,
 												Comprobante.VersionCFDI, Comprobante.SelloCFDI, Comprobante.RFCReceptor, Comprobante.uuid, 2)
 						End If
 					End If
@@ -598,7 +598,7 @@ Namespace Classes
 					rpt.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, filepath)
 					rpt.Dispose()
 
-					QR.DeleteQRCode(99, Comprobante.ID)
+					QR.DeleteQRCode(100 - Modulo, Comprobante.ID)
 
 					MessageBox.Show(String.Format("PDF exportado correctamente{0}{1}", vbNewLine, filepath), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
 

@@ -1756,11 +1756,11 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                                                            For i As Integer = 0 To bdsCartaPorteMercancia.HeaderTable.Rows.Count - 1
                                                                Dim drCartaPorte() As DataRow = bdsComplementoCartaPorte.HeaderTable.Select(String.Format("CpGuid='{0}'", bdsCartaPorteMercancia.HeaderTable.Rows(i)("parentCpGuid")))
                                                                bdsCartaPorteMercancia.HeaderTable.Rows(i)("CartaPorteId") = drCartaPorte(0)("num_doc")
-                                                               Dim drPedimentos() As DataRow = bdsCartaPorteMedimento.HeaderTable.Select(String.Format("parentCpGuid='{0}'", bdsCartaPorteMercancia.HeaderTable.Rows(i)("row_guid")))
+                                                               Dim drPedimentos() As DataRow = bdsCartaPorteMedimento.HeaderTable.Select(String.Format("row_guid='{0}'", bdsCartaPorteMercancia.HeaderTable.Rows(i)("row_guid")))
                                                                If drPedimentos.Length > 0 Then
                                                                    bdsCartaPorteMercancia.HeaderTable.Rows(i)("PedimentosId") = drPedimentos(0)("num_doc")
                                                                End If
-                                                               Dim drGuias() As DataRow = bdsGuiasIdentificacion.HeaderTable.Select(String.Format("parentCpGuid='{0}'", bdsCartaPorteMercancia.HeaderTable.Rows(i)("row_guid")))
+                                                               Dim drGuias() As DataRow = bdsGuiasIdentificacion.HeaderTable.Select(String.Format("row_guid='{0}'", bdsCartaPorteMercancia.HeaderTable.Rows(i)("row_guid")))
                                                                If drGuias.Length > 0 Then
                                                                    bdsCartaPorteMercancia.HeaderTable.Rows(i)("GuiasIdentificacionId") = drGuias(0)("num_doc")
                                                                End If

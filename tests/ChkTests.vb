@@ -84,6 +84,8 @@ Public Class ChkTests
     <Fact>
     Public Sub ChkWithoutModulesInstallsNoMenu()
         NewDatabase("none", False)
+        ' A module book registered without its header table is not installed either.
+        SqlHelper.ExecuteNonQuery("INSERT INTO dbBooks (BookName, HeaderTable, DetailTable, AssemblyName) VALUES ('gMaestraSAT', '', '', 'AuditaNet')", CONFIG.SystemConnectionString)
         Dim chk As New CLS_CHK_BAL()
         Assert.Equal(1, chk.ExecuteAssemblyBookStructure())
 
@@ -103,6 +105,8 @@ Public Class ChkTests
         Assert.True(SqlHelper.StoreProcedureExists("usp_RPT_COMPROBANTE_CARTA_PORTE_SAT_CartaPorte"))
         Assert.False(SqlHelper.StoreProcedureExists("usp_GetXMLGUARDATA"))
         Assert.Equal(4, Count("SELECT COUNT(*) FROM dbSubsets s JOIN dbButtons b ON b.IdConfiguracion = s.Id WHERE s.Code = 'Subset_ImpCartaPorteSAT'"))
+        ' Each button has the icon of its own prompt.
+        Assert.Equal(4, Count("SELECT COUNT(*) FROM dbButtons b JOIN dbImages i ON i.Id = b.IconImageId WHERE i.FilePath = b.IconPath"))
         ' Reports CP_IMPORTSAT and ImportacionCartaPorteSAT, one subset and layout, no menu.
         Assert.Equal({0, 0, 2, 1, 4, 1, 1}, Rows().Take(7))
     End Sub

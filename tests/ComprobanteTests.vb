@@ -44,27 +44,6 @@ Public Class ComprobanteTests
         Assert.Equal("", m_DAL.GetXMLComprobante("00000000-0000-0000-0000-000000000000", Modulo))
     End Sub
 
-    ''' <summary>Runs the launch line on a window thread; each window the option opens is handed to OnWindow, then closed.</summary>
-    Private Shared Sub RunShowing(Folder As String, Line As String, OnWindow As Action(Of Windows.Forms.Form))
-        Dim ui As New Threading.Thread(
-            Sub()
-                Using timer As New Windows.Forms.Timer With {.Interval = 200}
-                    AddHandler timer.Tick,
-                        Sub()
-                            For Each open In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToList()
-                                OnWindow(open)
-                                open.Close()
-                            Next
-                        End Sub
-                    timer.Start()
-                    Call New ImportacionCartaPorte.Classes.CLS_MenuExecute().ExecuteOption(Nothing, Line, Folder)
-                End Using
-            End Sub)
-        ui.SetApartmentState(Threading.ApartmentState.STA)
-        ui.Start()
-        Assert.True(ui.Join(60000), Line & ": a window did not close")
-    End Sub
-
     ''' <summary>ICAI and ICAS from the launch line (CLS_MenuOption.VerPrintFormat, DescargarPDF) on a GUARDATA invoice: while the
     ''' printed format is shown, the GDT report's QR procedure finds the invoice's QR code; the PDF names the invoice; no QR row is left.</summary>
     <Fact>
@@ -77,7 +56,10 @@ Public Class ComprobanteTests
 
         Dim shown As DataTable = Nothing
         RunShowing(folder, "ADMIN ADMIN ICAI " & UUID,
-                   Sub(preview) shown = SqlHelper.ExecuteDatatable("CALL USP_GetQRCodeGDT(@id)", CONFIG.SystemConnectionString, New SqlParameter("@id", id)))
+                   Function(preview)
+                       shown = SqlHelper.ExecuteDatatable("CALL USP_GetQRCodeGDT(@id)", CONFIG.SystemConnectionString, New SqlParameter("@id", id))
+                       Return True
+                   End Function)
         Assert.Equal(1, shown.Rows.Count)
         Assert.Contains("?id=" & UUID & "&rr=IMP060606IJ6&tt=58000.000000&fe=RkQyMA==", shown.Rows(0)("CadenaQR").ToString())
         Assert.Equal(New Byte() {&H89, &H50, &H4E, &H47}, CType(shown.Rows(0)("QRCode"), Byte()).Take(4).ToArray())
@@ -86,13 +68,14 @@ Public Class ComprobanteTests
         ' The save dialog is given a file in the test's folder; the program names the PDF after the UUID there.
         Dim message As String = Nothing
         RunShowing(folder, "ADMIN ADMIN ICAS " & UUID,
-                   Sub(window)
+                   Function(window)
                        Dim controls = window.Controls.Cast(Of Windows.Forms.Control)()
                        Dim save = controls.OfType(Of Windows.Forms.Button)().FirstOrDefault(Function(b) b.Text = "Save")
-                       If save Is Nothing Then message = window.Text : Return
+                       If save Is Nothing Then message = window.Text : Return True
                        controls.OfType(Of Windows.Forms.ComboBox)().First(Function(c) c.Text = "Save Here").Text = Path.Combine(folder, "elegido.PDF")
                        save.PerformClick()
-                   End Sub)
+                       Return True
+                   End Function)
         Dim pdf = Path.Combine(folder, UUID & ".PDF")
         Assert.Equal("Información", message)
         TestDatabase.Shell($"pdftotext ""{pdf}"" ""{pdf}.txt""")

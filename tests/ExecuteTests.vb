@@ -1,4 +1,5 @@
 Imports ImportacionCartaPorteCore.Classes
+Imports LORVAVEX.PROCNASA.GLOBAL
 
 ''' <summary>The option runner's argument, configuration and login rules (CLS_BaseExecute).</summary>
 Public Class ExecuteTests
@@ -15,6 +16,8 @@ Public Class ExecuteTests
 
     <Fact>
     Public Sub UnknownUserIsRefused()
+        ' On a first run the configuration object does not exist yet: it is read from the folder.
+        CONFIG = Nothing
         Dim r = New CLS_BaseExecute().ExecuteOption("1", "NOBODY NOPASS ICAA", TestDatabase.Folder)
         Assert.False(r.OK)
         Assert.Contains("El usuario especificado no existe", r.Description)

@@ -32,10 +32,37 @@ Friend Module ImportSetup
     Public Function Value(Sql As String) As String
         Return Convert.ToString(SqlHelper.ExecuteScalar(Sql, CONFIG.SystemConnectionString))
     End Function
+
+    ''' <summary>Runs the launch line on a window thread; each window the option opens is handed to OnWindow, then closed unless
+    ''' OnWindow returns False.</summary>
+    Public Sub RunShowing(Folder As String, Line As String, OnWindow As Func(Of Windows.Forms.Form, Boolean))
+        Dim ui As New Threading.Thread(
+            Sub()
+                Using timer As New Windows.Forms.Timer With {.Interval = 200}
+                    AddHandler timer.Tick,
+                        Sub()
+                            For Each open In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToList()
+                                If OnWindow(open) Then open.Close()
+                            Next
+                        End Sub
+                    timer.Start()
+                    Call New ImportacionCartaPorte.Classes.CLS_MenuExecute().ExecuteOption(Nothing, Line, Folder)
+                End Using
+            End Sub)
+        ui.SetApartmentState(Threading.ApartmentState.STA)
+        ui.Start()
+        Assert.True(ui.Join(60000), Line & ": a window did not close")
+    End Sub
+
+    ''' <summary>The text of a message box (Mono's MessageBoxForm), else Nothing.</summary>
+    Public Function MessageText(Window As Windows.Forms.Form) As String
+        Return CStr(Window.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(Window))
+    End Function
 End Module
 
 ''' <summary>A host runs ICAD and ICAA through 003's CLS_Execute on AUDITANET invoices (Carta Porte 1.0 and 2.0,
-''' one without the complement, one malformed, one 3.1 that 003 does not read).</summary>
+''' one without the complement, one malformed, one 3.1 that 003 does not read, one 2.0 that fails after its rail leg),
+''' then ICAG with a failing step.</summary>
 Public Class ExecuteImportTests
     Implements IDisposable
 
@@ -51,12 +78,12 @@ Public Class ExecuteImportTests
     Public Sub IcadRegistersAndIcaaImports()
         Dim folder = NewDatabase("imp")
         Call New CLS_AuditaNet().ExecuteAssemblyBookStructure()
-        AddInvoices("GMAESTRASAT (UUIDSAT, XMLSAT, TIPOCOMPROBANTESAT)", "cp10_autotransporte", "cp20_maritimo", "sin_cartaporte", "malformado", "cp31_ferroviario")
+        AddInvoices("GMAESTRASAT (UUIDSAT, XMLSAT, TIPOCOMPROBANTESAT)", "cp10_autotransporte", "cp20_maritimo", "sin_cartaporte", "malformado", "cp31_ferroviario", "cp20_ferroviario")
 
         Dim r = New CLS_Execute().ExecuteOption("1", "ADMIN ADMIN ICAD", folder)
         Assert.True(r.OK, r.Description)
-        Assert.Equal("10=10,20=10,00=00,99=10,31=10", Value("SELECT GROUP_CONCAT(CONCAT(RIGHT(UUID, 2), '=', EsCartaPorte + 0, CPImportado + 0) ORDER BY num_doc) FROM ControlImportacionSAT"))
-        Assert.Equal(4, New CLS_ImportacionCartaPorte_BAL().getCantFaltxImport(eModuleName.AUDITANET))
+        Assert.Equal("10=10,20=10,00=00,99=10,31=10,21=10", Value("SELECT GROUP_CONCAT(CONCAT(RIGHT(UUID, 2), '=', EsCartaPorte + 0, CPImportado + 0) ORDER BY num_doc) FROM ControlImportacionSAT"))
+        Assert.Equal(5, New CLS_ImportacionCartaPorte_BAL().getCantFaltxImport(eModuleName.AUDITANET))
 
         Dim log = Path.Combine(folder, "Temp", "BitacoraAUDITANET.txt")
         If File.Exists(log) Then File.Delete(log)
@@ -78,12 +105,21 @@ Public Class ExecuteImportTests
         Assert.Equal("2.0 BUQUE PACIFICO MSCU1234567", Value("SELECT CONCAT_WS(' ', c.Version, t.NombreEmbarcacion, d.MatriculaContenedor) FROM CartaPorteTransporteMaritimoSAT t " &
                                                           "JOIN ComplementoCartaPorteSAT c ON c.num_doc = t.CartaPorteId JOIN CartaPorteTransporteMaritimoSATDET d ON d.parent_row_guid = t.row_guid"))
 
-        ' Imported: 1.0 and 2.0; the malformed and the 3.1 stay pending, and the log tells their failed passes.
-        Assert.Equal("10=11,20=11,00=00,99=10,31=10", Value("SELECT GROUP_CONCAT(CONCAT(RIGHT(UUID, 2), '=', EsCartaPorte + 0, CPImportado + 0) ORDER BY num_doc) FROM ControlImportacionSAT"))
-        Assert.Equal(2, New CLS_ImportacionCartaPorte_BAL().getCantFaltxImport(eModuleName.AUDITANET))
+        ' The 2.0 invoice that failed after its rail leg leaves no car behind.
+        Assert.Equal("0", Value("SELECT COUNT(*) FROM CartaPorteTransporteFerroviarioCarroSAT"))
+
+        ' Imported: 1.0 and 2.0; the malformed, the 3.1 and the failed 2.0 stay pending, and the log tells their failed passes.
+        Assert.Equal("10=11,20=11,00=00,99=10,31=10,21=10", Value("SELECT GROUP_CONCAT(CONCAT(RIGHT(UUID, 2), '=', EsCartaPorte + 0, CPImportado + 0) ORDER BY num_doc) FROM ControlImportacionSAT"))
+        Assert.Equal(3, New CLS_ImportacionCartaPorte_BAL().getCantFaltxImport(eModuleName.AUDITANET))
         Dim text = File.ReadAllText(log)
-        Assert.Contains("Registros: 4" & vbCrLf & "Mensage: " & vbCrLf & "No Procesados: 2", text)
+        Assert.Contains("Registros: 5" & vbCrLf & "Mensage: " & vbCrLf & "No Procesados: 3", text)
         Assert.Contains("Reintentos restantes: 1", text)
+
+        ' ICAG: a step that fails (the master table is gone) goes to its module's log, and the steps after it leave the answer at FALLO.
+        SqlHelper.ExecuteNonQuery("DROP TABLE GMAESTRASAT", CONFIG.SystemConnectionString)
+        r = New CLS_Execute().ExecuteOption("1", "ADMIN ADMIN ICAG", folder)
+        Assert.Equal({"False", "FALLO"}, {r.OK.ToString(), r.Description})
+        Assert.Contains("doesn't exist", File.ReadAllText(log))
     End Sub
 
     <Fact>
@@ -94,7 +130,8 @@ Public Class ExecuteImportTests
     End Sub
 End Class
 
-''' <summary>The exe's import (004 CLS_ImportacionCartaPorte_BAL.ImportXML) of GUARDATA invoices with Carta Porte 3.0 (air) and 3.1 (rail).</summary>
+''' <summary>The exe's import (004 CLS_ImportacionCartaPorte_BAL.ImportXML) of GUARDATA invoices with Carta Porte 3.0 (air and sea),
+''' 3.1 (rail and sea) and 1.0 (owner, no drivers).</summary>
 Public Class ImportXmlTests
     Implements IDisposable
 
@@ -110,14 +147,14 @@ Public Class ImportXmlTests
     Public Sub ImportsVersions30And31()
         Dim folder = NewDatabase("imp4")
         Call New CLS_CHK_BAL().ExecuteAssemblyBookStructure()
-        AddInvoices("GMAESTRA (UUID, XML, TIPOCOMPROBANTE)", "cp30_aereo", "cp31_ferroviario")
+        AddInvoices("GMAESTRA (UUID, XML, TIPOCOMPROBANTE)", "cp30_aereo", "cp31_ferroviario", "cp10_propietario")
         Call New CLS_ControlImportacion_BAL().InsertAndValidateControlImportacion(eModuleName.GUARDATA)
         Dim import As New CLS_ImportacionCartaPorte_BAL With {.ConnectionString = CONFIG.SystemConnectionString, .ExecutionPath = folder}
-        Assert.Equal(2, import.getCantFaltxImport(eModuleName.GUARDATA))
+        Assert.Equal(3, import.getCantFaltxImport(eModuleName.GUARDATA))
 
         import.ImportXML(eModuleName.GUARDATA)
 
-        Assert.Equal("3.0 CCC30000-AAAA-4BBB-8CCC-000000000030,3.1 CCC31000-AAAA-4BBB-8CCC-000000000031 Entrada",
+        Assert.Equal("3.0 CCC30000-AAAA-4BBB-8CCC-000000000030,3.1 CCC31000-AAAA-4BBB-8CCC-000000000031 Entrada,1.0",
                      Value("SELECT GROUP_CONCAT(CONCAT_WS(' ', Version, IdCCP, EntradaSalidaMercancia) ORDER BY num_doc) FROM ComplementoCartaPorteGDT"))
         Assert.Equal("3.1 IMD", Value("SELECT CONCAT_WS(' ', c.Version, r.RegimenAduanero) FROM CartaPorteRegimenAduaneroCCPGDT r JOIN ComplementoCartaPorteGDT c ON c.num_doc = r.CartaPorteId"))
         Assert.Equal("3.1 XEXX010101000 123456789 USA", Value("SELECT CONCAT_WS(' ', c.Version, u.RFC, u.NumRegIdTrib, u.ResidenciaFiscal) FROM CartaPorteUbicacionGDT u " &
@@ -131,6 +168,9 @@ Public Class ImportXmlTests
         Assert.Equal("3.1 TS01 CDP001 KCSM310001 23500.000", Value("SELECT CONCAT_WS(' ', c.Version, f.TipoDeServicio, fd.TipoDerechoDePaso, k.MatriculaCarro, kd.PesoNetoMercancia) " &
                      "FROM CartaPorteTransporteFerroviarioGDT f JOIN ComplementoCartaPorteGDT c ON c.num_doc = f.CartaPorteId JOIN CartaPorteTransporteFerroviarioGDTDET fd ON fd.parent_row_guid = f.row_guid " &
                      "JOIN CartaPorteTransporteFerroviarioCarroGDT k ON k.TransporteFerroviarioId = f.num_doc AND k.CartaPorteId = c.num_doc JOIN CartaPorteTransporteFerroviarioCarroGDTDET kd ON kd.parent_row_guid = k.row_guid"))
+        Assert.Equal("3.0 CTR003 REM300001,3.1 CTR004 REM310001", Value("SELECT GROUP_CONCAT(CONCAT_WS(' ', c.Version, d.SubTipoRemCCP, d.PlacaCCP) ORDER BY d.num_det) FROM CartaPorteRemolqueCCPGDTDET d " &
+                     "JOIN CartaPorteTransporteMaritimoGDT t ON t.row_guid = d.parent_row_guid JOIN ComplementoCartaPorteGDT c ON c.num_doc = t.CartaPorteId"))
+        Assert.Equal("1.0 ARR090909ST1", Value("SELECT CONCAT_WS(' ', c.Version, p.RFC) FROM CartaPortePropietarioGDT p JOIN ComplementoCartaPorteGDT c ON c.num_doc = p.CartaPorteId"))
         Assert.Equal(0, import.getCantFaltxImport(eModuleName.GUARDATA))
     End Sub
 End Class

@@ -50,4 +50,15 @@ Public Class ProjectTests
         Assert.EndsWith("database=" & db, CONFIG.SystemConnectionString)
         Assert.Equal(UUID, SqlHelper.ExecuteScalar("SELECT UUID FROM ControlImportacionSAT WHERE EsCartaPorte = 1", CONFIG.SystemConnectionString))
     End Sub
+
+    ''' <summary>A host's run with a project that is in no Projects.sys (and the licence service refuses), or whose database can't
+    ''' be reached, answers the message as a failure.</summary>
+    <Fact>
+    Public Sub UnknownOrUnreachableProjectIsAFailedAnswer()
+        WriteProjects(TestDatabase.Name)
+        Dim r = New CLS_Execute().ExecuteOption("1", "ADMIN ADMIN ICAD [ProjectId=9]", TestDatabase.Folder)
+        Assert.Equal({"False", "No fue posible encontrar al proyecto [9] especificado en el Projects.sys"}, {r.OK.ToString(), r.Description})
+        r = New CLS_Execute().ExecuteOption("1", "ADMIN ADMIN ICAD [ProjectId=3]", TestDatabase.Folder)
+        Assert.Equal({"False", "No fue posible contectarse al proyecto especificado: 3"}, {r.OK.ToString(), r.Description})
+    End Sub
 End Class

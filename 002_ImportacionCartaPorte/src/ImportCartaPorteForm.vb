@@ -39,6 +39,7 @@ Public Class ImportCartaPorteForm
                     Try
 
                         ProgressBarControl1.EditValue = 0
+                        RegistrosProcesados = 0
                         ' Counted after the validation step so that documents registered by that
                         ' step are included in the progress divisor.
                         regfalt = ControlImportacionBAl.getCantFaltxImport(modulo)
@@ -48,11 +49,13 @@ Public Class ImportCartaPorteForm
                     End Try
 
                     ' Reached only when both steps finish without an exception; otherwise the form
-                    ' stays open and shows no message.
+                    ' stays open and the Catch shows the error.
                     ResultadoTextEdit.Text = "Proceso de importación finalizada correctamente"
                     MessageBox.Show(ResultadoTextEdit.Text, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Me.Close()
                 Catch ex As Exception
+                    ResultadoTextEdit.Text = ex.Message
+                    MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
             Finally
                 Me.bEnableEvents = True

@@ -80,19 +80,19 @@ Public Class CLS_CHK_BAL
     Public Overrides Function GetDefaultBookStruct() As List(Of LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure)
         Dim items As New List(Of LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure)()
 
-        If Not String.IsNullOrWhiteSpace(AudBookName) OrElse AudBookName IsNot Nothing Then
+        If Not String.IsNullOrWhiteSpace(AudBookName) AndAlso AudBookName IsNot Nothing Then
             items.AddRange(chkAud.GetDefaultBookStruct)
             items.Add(New CLS_CartaPorteDocumentacionAduaneraSAT_BAL().GetBookStructure(chkAud.GetAssemblyName))
             items.Add(New CLS_CartaPorteRegimenAduaneroCCPSAT_BAL().GetBookStructure(chkAud.GetAssemblyName))
             items.Add(New CLS_CartaPorteRemolqueCCPSAT_BAL().GetBookStructure(chkAud.GetAssemblyName))
         End If
-        If Not String.IsNullOrWhiteSpace(GDTBookName) OrElse GDTBookName IsNot Nothing Then
+        If Not String.IsNullOrWhiteSpace(GDTBookName) AndAlso GDTBookName IsNot Nothing Then
             items.AddRange(chkGDT.GetDefaultBookStruct)
             items.Add(New CLS_CartaPorteDocumentacionAduaneraGDT_BAL().GetBookStructure(chkGDT.GetAssemblyName))
             items.Add(New CLS_CartaPorteRegimenAduaneroCCPGDT_BAL().GetBookStructure(chkGDT.GetAssemblyName))
             items.Add(New CLS_CartaPorteRemolqueCCPGDT_BAL().GetBookStructure(chkGDT.GetAssemblyName))
         End If
-        If Not String.IsNullOrWhiteSpace(VALBookName) OrElse VALBookName IsNot Nothing Then
+        If Not String.IsNullOrWhiteSpace(VALBookName) AndAlso VALBookName IsNot Nothing Then
             items.AddRange(chkVAL.GetDefaultBookStruct)
             items.Add(New CLS_CartaPorteDocumentacionAduaneraVAL_BAL().GetBookStructure(chkVAL.GetAssemblyName))
             items.Add(New CLS_CartaPorteRegimenAduaneroCCPVAL_BAL().GetBookStructure(chkVAL.GetAssemblyName))
@@ -191,8 +191,7 @@ Public Class CLS_CHK_BAL
 
     ''' <summary>
     ''' Opens connections and a transaction, builds the base and optional book structures, then
-    ''' this module's menu, ribbon and image, and commits. On an exception it rolls back when
-    ''' the helper holds connections.
+    ''' this module's menu, ribbon and image, and commits. On an exception it rolls back.
     ''' </summary>
     Public Overrides Function ExecuteAssemblyBookStructure() As Integer
         Dim chkConnections As New LORVAVEX.PROCNASA.Clases.CLS_CHKConnections
@@ -211,17 +210,17 @@ Public Class CLS_CHK_BAL
                 MyBase.ExecuteAssemblyBookStructure()
 
                 'MAESTRO AUDITA TAB
-                If Not String.IsNullOrWhiteSpace(AudBookName) OrElse AudBookName IsNot Nothing Then
+                If Not String.IsNullOrWhiteSpace(AudBookName) AndAlso AudBookName IsNot Nothing Then
                     chkAud.ExecuteAssemblyStructure()
                     ImpCartaPorte = True
                 End If
                 'GUARDATA BOOK GDT
-                If Not String.IsNullOrWhiteSpace(GDTBookName) OrElse GDTBookName IsNot Nothing Then
+                If Not String.IsNullOrWhiteSpace(GDTBookName) AndAlso GDTBookName IsNot Nothing Then
                     chkGDT.ExecuteAssemblyStructure()
                     ImpCartaPorte = True
                 End If
                 'Validanet VAL
-                If Not String.IsNullOrWhiteSpace(VALBookName) OrElse VALBookName IsNot Nothing Then
+                If Not String.IsNullOrWhiteSpace(VALBookName) AndAlso VALBookName IsNot Nothing Then
                     chkVAL.ExecuteAssemblyStructure()
                     ImpCartaPorte = True
                 End If
@@ -237,10 +236,10 @@ Public Class CLS_CHK_BAL
 
 
         Catch ex As Exception
-            ' Rollback happens only when the shared helper holds connections. The exception is
-            ' rethrown as a plain Exception carrying just the message, so callers see neither
-            ' the original type nor its stack trace.
-            If LORVAVEX.PROCNASA.DataAccess.SqlHelper.CHKConnections IsNot Nothing Then
+            ' Rolls back what this call's connections opened. The exception is rethrown as a
+            ' plain Exception carrying just the message, so callers see neither the original
+            ' type nor its stack trace.
+            If chkConnections IsNot Nothing Then
                 chkConnections.CloseWithRollBack()
             End If
             Throw New Exception(ex.Message)
@@ -345,19 +344,19 @@ Public Class CLS_CHK_BAL
         End If
         VerificationName(GetAssemblyName, "Carta Porte Importados SAT")
         If result = 0 Then
-            If Not String.IsNullOrWhiteSpace(AudBookName) OrElse AudBookName IsNot Nothing Then
+            If Not String.IsNullOrWhiteSpace(AudBookName) AndAlso AudBookName IsNot Nothing Then
                 oCLSMENU.CreateMenuOption(Nivel31, "Carta Porte Importados SAT", "", "SUBSET", oInternalSubSet.GetSubSetConfiguration("Subset_ImpCartaPorteSAT").Id, LORVAVEX.PROCNASA.BusinessLayer.CLS_Image.ConvertImageToByteArray(My.Resources.InsertTable_32x32, System.Drawing.Imaging.ImageFormat.Png), GetAssemblyUrl(), GetAssemblyName, "")
             End If
         End If
         VerificationName(GetAssemblyName, "Carta Porte Importados GDT")
         If result = 0 Then
-            If Not String.IsNullOrWhiteSpace(GDTBookName) OrElse GDTBookName IsNot Nothing Then
+            If Not String.IsNullOrWhiteSpace(GDTBookName) AndAlso GDTBookName IsNot Nothing Then
                 oCLSMENU.CreateMenuOption(Nivel31, "Carta Porte Importados GDT", "", "SUBSET", oInternalSubSet.GetSubSetConfiguration("Subset_ImpCartaPorteGDT").Id, LORVAVEX.PROCNASA.BusinessLayer.CLS_Image.ConvertImageToByteArray(My.Resources.InsertTable_32x32, System.Drawing.Imaging.ImageFormat.Png), GetAssemblyUrl(), GetAssemblyName, "")
             End If
         End If
         VerificationName(GetAssemblyName, "Carta Porte Importados VAL")
         If result = 0 Then
-            If Not String.IsNullOrWhiteSpace(VALBookName) OrElse VALBookName IsNot Nothing Then
+            If Not String.IsNullOrWhiteSpace(VALBookName) AndAlso VALBookName IsNot Nothing Then
                 oCLSMENU.CreateMenuOption(Nivel31, "Carta Porte Importados VAL", "", "SUBSET", oInternalSubSet.GetSubSetConfiguration("Subset_ImpCartaPorteVAL").Id, LORVAVEX.PROCNASA.BusinessLayer.CLS_Image.ConvertImageToByteArray(My.Resources.InsertTable_32x32, System.Drawing.Imaging.ImageFormat.Png), GetAssemblyUrl(), GetAssemblyName, "")
             End If
         End If
@@ -404,21 +403,21 @@ Public Class CLS_CHK_BAL
 
         VerificationVerifyRibbon(GetAssemblyName, "Carta Porte Importados SAT")
         If result = 0 Then
-            If Not String.IsNullOrWhiteSpace(AudBookName) OrElse AudBookName IsNot Nothing Then
+            If Not String.IsNullOrWhiteSpace(AudBookName) AndAlso AudBookName IsNot Nothing Then
                 ribbonItems.Add("Carta Porte Importados SAT")
             End If
         End If
 
         VerificationVerifyRibbon(GetAssemblyName, "Carta Porte Importados GDT")
         If result = 0 Then
-            If Not String.IsNullOrWhiteSpace(GDTBookName) OrElse GDTBookName IsNot Nothing Then
+            If Not String.IsNullOrWhiteSpace(GDTBookName) AndAlso GDTBookName IsNot Nothing Then
                 ribbonItems.Add("Carta Porte Importados GDT")
             End If
         End If
 
         VerificationVerifyRibbon(GetAssemblyName, "Carta Porte Importados VAL")
         If result = 0 Then
-            If Not String.IsNullOrWhiteSpace(VALBookName) OrElse VALBookName IsNot Nothing Then
+            If Not String.IsNullOrWhiteSpace(VALBookName) AndAlso VALBookName IsNot Nothing Then
                 ribbonItems.Add("Carta Porte Importados VAL")
             End If
         End If

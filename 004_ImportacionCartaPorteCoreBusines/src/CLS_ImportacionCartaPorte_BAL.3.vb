@@ -382,8 +382,8 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                         Dim NewRemolqueDet = bdsRemolqueCCP30.DetailsTable.NewRow()
                         NewRemolqueDet.BeginEdit()
                         NewRemolqueDet("parent_row_guid") = guid
-
-
+                        NewRemolqueDet("SubTipoRemCCP") = RemolqueCCP.SubTipoRemCCP
+                        NewRemolqueDet("PlacaCCP") = RemolqueCCP.PlacaCCP
                         NewRemolqueDet.EndEdit()
                         bdsRemolqueCCP30.DetailsTable.Rows.Add(NewRemolqueDet)
                     Next
@@ -396,8 +396,8 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
     End Sub
 
     ''' <summary>
-    ''' Maps the version 3.1 maritime node. It writes the same header and container columns as the
-    ''' 3.0 version.
+    ''' Maps the version 3.1 maritime node. It writes the same header, container and trailer rows
+    ''' as the 3.0 version.
     ''' </summary>
     Private Sub ParseToDataTableTransporteMaritimo31(ByRef bdsTransporteMaritimo As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset,
                                           ByRef bdsRemolqueCCP As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset,
@@ -458,6 +458,22 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                         newcontenedor("FechaCertificacionCCP") = contenedor.FechaCertificacionCCP
                         newcontenedor.EndEdit()
                         bdsTransporteMaritimo.DetailsTable.Rows.Add(newcontenedor)
+                    Next
+                End If
+
+                If Not CartaporteInfo.Mercancias.TransporteMaritimo.RemolquesCCP Is Nothing Then
+                    Dim NewRemolqueCCP = bdsRemolqueCCP.HeaderTable.NewRow()
+                    NewRemolqueCCP("row_guid") = guid
+                    bdsRemolqueCCP.HeaderTable.Rows.Add(NewRemolqueCCP)
+
+                    For Each RemolqueCCP In CartaporteInfo.Mercancias.TransporteMaritimo.RemolquesCCP
+                        Dim NewRemolqueDet = bdsRemolqueCCP.DetailsTable.NewRow()
+                        NewRemolqueDet.BeginEdit()
+                        NewRemolqueDet("parent_row_guid") = guid
+                        NewRemolqueDet("SubTipoRemCCP") = RemolqueCCP.SubTipoRemCCP
+                        NewRemolqueDet("PlacaCCP") = RemolqueCCP.PlacaCCP
+                        NewRemolqueDet.EndEdit()
+                        bdsRemolqueCCP.DetailsTable.Rows.Add(NewRemolqueDet)
                     Next
                 End If
             End If

@@ -512,12 +512,13 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
 
     ''' <summary>
     ''' Adds one driver row per operator in the first Operadores entry of a version 1.0
-    ''' complement. Each row gets its own row_guid, and no detail rows are written.
+    ''' complement, none when there is no Operadores. Each row gets its own row_guid, and no
+    ''' detail rows are written.
     ''' </summary>
     Private Sub ParseToDataTableOperador(ByRef bdsOperador As CLS_BookDataset, CartaporteInfo As CFDLib.Entities.Complementos.CartaPorte.CartaPorte, ComprobanteId As Decimal, id As String)
         Try
             'Agregar los datos fiscales del Operador de la unidad a la transaccion
-            If IsNothing(CartaporteInfo.FiguraTransporte.Operadores(0)) = False Then
+            If IsNothing(CartaporteInfo.FiguraTransporte.Operadores?.FirstOrDefault()) = False Then
                 For Each oper As CFDLib.Entities.Complementos.CartaPorte.CartaPorteFiguraTransporteOperadoresOperador In CartaporteInfo.FiguraTransporte.Operadores(0)
                     Dim rowOperador As DataRow = bdsOperador.HeaderTable.NewRow
                     ' The row_guid set here is not used by any detail row in this method.

@@ -362,6 +362,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                     Descartar(myGuiaIdentificacionDataSet, currentCartaPorteGuid, "ParentCpGuid")
                     Descartar(myDocumentacionAduaneraDataSet, currentCartaPorteGuid, "ParentCpGuid")
                     Descartar(myRemolqueDataSet, currentCartaPorteGuid, "ParentCpGuid")
+                    Descartar(myRegimenesDataSet, currentCartaPorteGuid, "ParentCpGuid")
 
                 End Try
 

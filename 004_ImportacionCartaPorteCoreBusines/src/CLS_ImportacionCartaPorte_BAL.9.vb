@@ -276,7 +276,6 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                     If Not String.IsNullOrWhiteSpace(oCartaPorteInfo.Version) Then
 
                         Dim CantDecimalesMonto As Integer = 150
-                        parentDocGuid = 1
 
                         Select Case oCartaPorteInfo.Version
 

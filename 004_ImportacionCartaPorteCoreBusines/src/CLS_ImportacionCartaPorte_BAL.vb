@@ -125,6 +125,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                 End If
             Loop
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>

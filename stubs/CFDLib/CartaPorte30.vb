@@ -216,8 +216,9 @@ Namespace CFDLib.Entities.Complementos.CartaPorte30
         <XmlAttribute> Public Property FechaCertificacionCCP As String
     End Class
 
-    ''' <summary>Only counted: the importer reads none of its attributes.</summary>
     Public Class CartaPorteMercanciasTransporteMaritimoRemolqueCCP
+        <XmlAttribute> Public Property SubTipoRemCCP As String
+        <XmlAttribute> Public Property PlacaCCP As String
     End Class
 
     Public Class CartaPorteMercanciasTransporteAereo

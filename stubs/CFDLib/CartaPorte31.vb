@@ -208,6 +208,13 @@ Namespace CFDLib.Entities.Complementos.CartaPorte31
         <XmlAttribute> Public Property NumConocEmbarc As String
         <XmlAttribute> Public Property PermisoTempNavegacion As String
         <XmlElement> Public Property Contenedor As CartaPorteMercanciasTransporteMaritimoContenedor()
+        ' Read on TransporteMaritimo, as in 3.0.
+        <XmlArrayItem("RemolqueCCP", IsNullable:=False)> Public Property RemolquesCCP As CartaPorteMercanciasTransporteMaritimoRemolqueCCP()
+    End Class
+
+    Public Class CartaPorteMercanciasTransporteMaritimoRemolqueCCP
+        <XmlAttribute> Public Property SubTipoRemCCP As String
+        <XmlAttribute> Public Property PlacaCCP As String
     End Class
 
     Public Class CartaPorteMercanciasTransporteMaritimoContenedor

@@ -23,7 +23,7 @@ Namespace CartaPorteCore.DataLayer
             {"CartaPorteGuiaIdentificacion", {"CartaPorteGuiasIdentificacion", "|NumeroGuiaIdentificacion Descripcion Peso"}},
             {"CartaPorteDocumentacionAduanera", {"CartaPorteDocumentacionAduanera", "|TipoDocumento NumPedimento IdentDocAduanero RFCImpo"}},
             {"CartaPorteRegimenAduaneroCCP", {"CartaPorteRegimenAduaneroCCP", "CartaPorteId:I ComprobanteId:D RegimenAduanero"}},
-            {"CartaPorteRemolqueCCP", {"CartaPorteRemolqueCCP", "|"}},
+            {"CartaPorteRemolqueCCP", {"CartaPorteRemolqueCCP", "|SubTipoRemCCP PlacaCCP"}},
             {"CartaPorteAutoTransporteFederal", {"CartaPorteAutoTransporteFederal", "CartaPorteId:I ComprobanteId:D PermisoSCT NumPermisoSCT NombreAseguradora NumPolizaSeguro ConfigVehicular PlacaVM AnioModeloVM PesoBrutoVehicular AseguraMedAmbiente PolizaMedAmbiente AseguraCarga PolizaCarga PrimaSeguro|SubTipoRemolque Placa"}},
             {"CartaPorteTransporteMaritimo", {"CartaPorteTransporteMaritimo", "CartaPorteId:I ComprobanteId:D PermisoSCT NumPermisoSCT NombreAseguradora NumPolizaSeguro TipoEmbarcacion Matricula NumeroOMI AnioEmbarcacion NombreEmbarcacion NacionalidadEmbarcacion UnidadesArqueoBruto TipoCarga NumeroCertificadoITC Eslora Manga Calado Puntal LineaNaviera NombreAgenteNaviero NumAutorizacionNaviero NumViaje NumConocimientoEmbarque PermisoTempNavegacion" &
                 "|MatriculaContenedor TipoContenedor NumPrecinto IdCCPRelacionado PlacaVMCCP FechaCertificacionCCP"}},

@@ -119,24 +119,23 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks
                 .ExeFullPath = r("ExeFullPath").ToString(), .ExeParameters = r("ExeParameters").ToString(), .IconPath = r("IconPath").ToString()}).ToList()
         End Function
 
-        ''' <summary>Stores the image file and gives back the new image's id in ImageId.</summary>
-        Public Sub UploadIconImageFile(ByRef ImageId As Integer, ImagePath As String, UserInitials As String)
-            ImageId = Convert.ToInt32(SqlHelper.ExecuteScalar("INSERT INTO dbImages (FilePath, ImageData, UploadedBy, UploadDate) VALUES (@path, @data, @user, NOW()); SELECT LAST_INSERT_ID();",
-                ConnectionString, SqlArg("@path", ImagePath), SqlArg("@data", File.ReadAllBytes(ImagePath)), SqlArg("@user", If(UserInitials, ""))))
+        ''' <summary>Stores the image file as the icon of the saved button ButtonId.</summary>
+        Public Sub UploadIconImageFile(ButtonId As Integer, ImagePath As String, UserInitials As String)
+            SqlHelper.ExecuteNonQuery("INSERT INTO dbImages (FilePath, ImageData, UploadedBy, UploadDate) VALUES (@path, @data, @user, NOW()); UPDATE dbButtons SET IconImageId = LAST_INSERT_ID() WHERE Id = @button;",
+                ConnectionString, SqlArg("@path", ImagePath), SqlArg("@data", File.ReadAllBytes(ImagePath)), SqlArg("@user", If(UserInitials, "")), SqlArg("@button", ButtonId))
         End Sub
 
-        ''' <summary>Inserts or updates the button, linked to the last image uploaded from its IconPath; returns its id.</summary>
+        ''' <summary>Inserts or updates the button; returns its id.</summary>
         Public Function Save(Info As CLS_ButtonInfo) As Integer
             Dim values = {SqlArg("@id", Info.Id), SqlArg("@program", If(Info.ProgramName, "")), SqlArg("@section", If(Info.ProgramSectionName, "")), SqlArg("@config", Info.IdConfiguracion),
                 SqlArg("@prompt", If(Info.Prompt, "")), SqlArg("@description", If(Info.Description, "")), SqlArg("@process", CInt(Info.ProcessType)), SqlArg("@option", CInt(Info.MinetraOptionType)),
                 SqlArg("@enabled", Info.Enabled), SqlArg("@exe", If(Info.ExeFullPath, "")), SqlArg("@parameters", If(Info.ExeParameters, "")), SqlArg("@icon", Info.IconPath)}
-            Const Image = "(SELECT MAX(Id) FROM dbImages WHERE FilePath = @icon)"
             If Info.Id > 0 Then
                 SqlHelper.ExecuteNonQuery("UPDATE dbButtons SET ProgramName = @program, ProgramSectionName = @section, IdConfiguracion = @config, Prompt = @prompt, Description = @description, " &
-                    "ProcessType = @process, MinetraOptionType = @option, Enabled = @enabled, ExeFullPath = @exe, ExeParameters = @parameters, IconPath = @icon, IconImageId = " & Image & " WHERE Id = @id", ConnectionString, values)
+                    "ProcessType = @process, MinetraOptionType = @option, Enabled = @enabled, ExeFullPath = @exe, ExeParameters = @parameters, IconPath = @icon WHERE Id = @id", ConnectionString, values)
             Else
-                Info.Id = Convert.ToInt32(SqlHelper.ExecuteScalar("INSERT INTO dbButtons (ProgramName, ProgramSectionName, IdConfiguracion, Prompt, Description, ProcessType, MinetraOptionType, Enabled, ExeFullPath, ExeParameters, IconPath, IconImageId) " &
-                    "VALUES (@program, @section, @config, @prompt, @description, @process, @option, @enabled, @exe, @parameters, @icon, " & Image & "); SELECT LAST_INSERT_ID();", ConnectionString, values))
+                Info.Id = Convert.ToInt32(SqlHelper.ExecuteScalar("INSERT INTO dbButtons (ProgramName, ProgramSectionName, IdConfiguracion, Prompt, Description, ProcessType, MinetraOptionType, Enabled, ExeFullPath, ExeParameters, IconPath) " &
+                    "VALUES (@program, @section, @config, @prompt, @description, @process, @option, @enabled, @exe, @parameters, @icon); SELECT LAST_INSERT_ID();", ConnectionString, values))
             End If
             Return Info.Id
         End Function

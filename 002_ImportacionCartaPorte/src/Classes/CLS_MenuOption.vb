@@ -87,7 +87,7 @@ Namespace Classes
 						PerformOptionInsertAndValidateControlImportacion(eModuleName.ValidaNet)
 					' Runs control insert/validate for all three sources, then import for all
 					' three. Each step has its own Try, so one failure does not stop the rest. A
-					' failure only appends its message as one line to the log file, and
+					' failure only appends its message as one line to its module's log file, and
 					' AppendAllLines creates the file if it is absent.
 					Case "ICAG"
 						Try
@@ -99,13 +99,13 @@ Namespace Classes
 						Try
 							PerformOptionInsertAndValidateControlImportacion(eModuleName.GUARDATA)
 						Catch ex As Exception
-							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.AUDITANET.ToString()), New String() {ex.Message})
+							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.GUARDATA.ToString()), New String() {ex.Message})
 						End Try
 
 						Try
 							PerformOptionInsertAndValidateControlImportacion(eModuleName.ValidaNet)
 						Catch ex As Exception
-							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.AUDITANET.ToString()), New String() {ex.Message})
+							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.ValidaNet.ToString()), New String() {ex.Message})
 						End Try
 
 
@@ -118,13 +118,13 @@ Namespace Classes
 						Try
 							PerformOptionImportacion(eModuleName.GUARDATA)
 						Catch ex As Exception
-							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.AUDITANET.ToString()), New String() {ex.Message})
+							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.GUARDATA.ToString()), New String() {ex.Message})
 						End Try
 
 						Try
 							PerformOptionImportacion(eModuleName.ValidaNet)
 						Catch ex As Exception
-							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.AUDITANET.ToString()), New String() {ex.Message})
+							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.ValidaNet.ToString()), New String() {ex.Message})
 						End Try
 					Case "ICAH"
 						VerPrintFormat(eModuleName.AUDITANET, ParameterList)
@@ -154,19 +154,23 @@ Namespace Classes
 						DescargarPDF(eModuleName.AUDITANET, ParameterList)
 					Case "ICAO"
 						DescargarXML(eModuleName.AUDITANET, ParameterList)
-					' Same two steps for SAT only. The closing message is shown whether or not
-					' either step threw.
+					' Same two steps for SAT only. A step that threw is logged, and the last failure
+					' is then shown in place of the closing message.
 					Case "ICAP"
+						Dim Fallo As Exception = Nothing
 						Try
 							PerformOptionInsertAndValidateControlImportacion(eModuleName.AUDITANET)
 						Catch ex As Exception
 							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.AUDITANET.ToString()), New String() {ex.Message})
+							Fallo = ex
 						End Try
 						Try
 							PerformOptionImportacion(eModuleName.AUDITANET)
 						Catch ex As Exception
 							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.AUDITANET.ToString()), New String() {ex.Message})
+							Fallo = ex
 						End Try
+						If Fallo IsNot Nothing Then Throw Fallo
 						MessageBox.Show("Proceso finalizado correctamente.", "", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
 					Case "ICAQ"
@@ -531,9 +535,9 @@ Namespace Classes
 					MessageBox.Show(String.Format("El UUID: {0} No tiene XML.", UUID))
 					Return
 				End If
-				Dim XmlViewer = New xICC120010(XML)
-
-				XmlViewer.ShowDialog(Me.ParentForm)
+				Using XmlViewer = New xICC120010(XML)
+					XmlViewer.ShowDialog(Me.ParentForm)
+				End Using
 			End If
 		End Sub
 
@@ -592,11 +596,9 @@ Namespace Classes
 						End If
 					End If
 
-					Dim rpt As New ReportDocument
-					rpt = CLS_Report.LoadRPT(ReportPath, Parameters)
-
-					rpt.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, filepath)
-					rpt.Dispose()
+					Using rpt As ReportDocument = CLS_Report.LoadRPT(ReportPath, Parameters)
+						rpt.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, filepath)
+					End Using
 
 					QR.DeleteQRCode(100 - Modulo, Comprobante.ID)
 

@@ -100,9 +100,9 @@ Namespace BusinessLayer
                 End If
                 Return 1
             Catch ex As Exception
-                ' Rolls back only when a shared connection holder has been set; the new exception
-                ' carries the message alone.
-                If SqlHelper.CHKConnections IsNot Nothing Then transaccion.CloseWithRollBack()
+                ' Rolls back what this call's connections opened; the new exception carries the
+                ' message alone.
+                If transaccion IsNot Nothing Then transaccion.CloseWithRollBack()
                 Throw New Exception(ex.Message)
             Finally
                 ' Always closes the wait form that ExecuteAssemblyStructure opened, whether the
@@ -441,10 +441,10 @@ Namespace BusinessLayer
                 ' A missing icon file does not stop the button from being created; it is just
                 ' saved without an icon.
                 If Not String.IsNullOrEmpty(imageFilePath) AndAlso IO.File.Exists(imageFilePath) Then
-                    bal.UploadIconImageFile(btnId, imageFilePath, LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Iniciales)
                     bin.IconPath = imageFilePath
                 End If
                 btnId = bal.Save(bin)
+                If bin.IconPath IsNot Nothing Then bal.UploadIconImageFile(btnId, imageFilePath, LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Iniciales)
             End If
 
             bin = New CLS_ButtonInfo
@@ -462,10 +462,10 @@ Namespace BusinessLayer
                 bin.ExeParameters = "&USR &PASS ICAO &UUID"
                 imageFilePath = GetResourceIcon_Path("BtnExpXML")
                 If Not String.IsNullOrEmpty(imageFilePath) AndAlso IO.File.Exists(imageFilePath) Then
-                    bal.UploadIconImageFile(btnId, imageFilePath, LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Iniciales)
                     bin.IconPath = imageFilePath
                 End If
                 btnId = bal.Save(bin)
+                If bin.IconPath IsNot Nothing Then bal.UploadIconImageFile(btnId, imageFilePath, LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Iniciales)
             End If
 
             bin = New CLS_ButtonInfo
@@ -483,10 +483,10 @@ Namespace BusinessLayer
                 bin.ExeParameters = "&USR &PASS ICAN &UUID"
                 imageFilePath = GetResourceIcon_Path("BtnExpPDF")
                 If Not String.IsNullOrEmpty(imageFilePath) AndAlso IO.File.Exists(imageFilePath) Then
-                    bal.UploadIconImageFile(btnId, imageFilePath, LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Iniciales)
                     bin.IconPath = imageFilePath
                 End If
                 btnId = bal.Save(bin)
+                If bin.IconPath IsNot Nothing Then bal.UploadIconImageFile(btnId, imageFilePath, LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Iniciales)
             End If
 
             bin = New CLS_ButtonInfo
@@ -504,10 +504,10 @@ Namespace BusinessLayer
                 bin.ExeParameters = "&USR &PASS ICAH &UUID"
                 imageFilePath = GetResourceIcon_Path("BtnVerRPT")
                 If Not String.IsNullOrEmpty(imageFilePath) AndAlso IO.File.Exists(imageFilePath) Then
-                    bal.UploadIconImageFile(btnId, imageFilePath, LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Iniciales)
                     bin.IconPath = imageFilePath
                 End If
                 btnId = bal.Save(bin)
+                If bin.IconPath IsNot Nothing Then bal.UploadIconImageFile(btnId, imageFilePath, LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Iniciales)
             End If
 
         End Sub

@@ -60,15 +60,15 @@ Friend Class CLS_CHK_BAL
     Public Overrides Function GetDefaultBookStruct() As System.Collections.Generic.List(Of LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure)
         ' AUDITOR DE CFDs
         Dim l_lstResult As New List(Of LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure)()
-        If Not String.IsNullOrWhiteSpace(AudBookName) Or AudBookName IsNot Nothing Then
+        If Not String.IsNullOrWhiteSpace(AudBookName) AndAlso AudBookName IsNot Nothing Then
             l_lstResult.AddRange(chkAud.GetDefaultBookStruct)
         End If
         ' GUARDATA
-        If Not String.IsNullOrWhiteSpace(GDTBookName) Or GDTBookName IsNot Nothing Then
+        If Not String.IsNullOrWhiteSpace(GDTBookName) AndAlso GDTBookName IsNot Nothing Then
             l_lstResult.AddRange(chkGDT.GetDefaultBookStruct)
         End If
         ' VALIDA-NET
-        If Not String.IsNullOrWhiteSpace(VALBookName) Or VALBookName IsNot Nothing Then
+        If Not String.IsNullOrWhiteSpace(VALBookName) AndAlso VALBookName IsNot Nothing Then
             l_lstResult.AddRange(chkVAL.GetDefaultBookStruct)
         End If
         Dim AduanaBAL As New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_CFDIAduanaBAL
@@ -181,17 +181,17 @@ Friend Class CLS_CHK_BAL
                 MyBase.ExecuteAssemblyBookStructure()
 
                 ' ACTUALIZACION DEL MÓDULO AUDITOR DE CFDs
-                If Not String.IsNullOrWhiteSpace(AudBookName) Or AudBookName IsNot Nothing Then
+                If Not String.IsNullOrWhiteSpace(AudBookName) AndAlso AudBookName IsNot Nothing Then
                     chkAud.ExecuteAssemblyStructure()
                     ImpCartaPorte = True
                 End If
                 ' GUARDATA
-                If Not String.IsNullOrWhiteSpace(GDTBookName) Or GDTBookName IsNot Nothing Then
+                If Not String.IsNullOrWhiteSpace(GDTBookName) AndAlso GDTBookName IsNot Nothing Then
                     chkGDT.ExecuteAssemblyStructure()
                     ImpCartaPorte = True
                 End If
                 ' VALIDA-NET
-                If Not String.IsNullOrWhiteSpace(VALBookName) Or VALBookName IsNot Nothing Then
+                If Not String.IsNullOrWhiteSpace(VALBookName) AndAlso VALBookName IsNot Nothing Then
                     chkVAL.ExecuteAssemblyStructure()
                     ImpCartaPorte = True
                 End If
@@ -213,7 +213,7 @@ Friend Class CLS_CHK_BAL
 
         Catch ex As Exception
 
-            If LORVAVEX.EVRERA.DataAccess.SqlHelper.CHKConnections IsNot Nothing Then
+            If CHKConnections IsNot Nothing Then
                 CHKConnections.CloseWithRollBack()
             End If
 
@@ -297,7 +297,7 @@ Friend Class CLS_CHK_BAL
                                   LORVAVEX.EVRERA.BusinessLayer.CLS_Image.ConvertImageToByteArray(My.Resources.EmitidosBarButtonItem_ImageOptions_LargeImage, System.Drawing.Imaging.ImageFormat.Png),
                                   Me.GetAssemblyUrl(), Me.GetAssemblyName(), "")
 
-        If Not String.IsNullOrWhiteSpace(AudBookName) Or AudBookName IsNot Nothing Then
+        If Not String.IsNullOrWhiteSpace(AudBookName) AndAlso AudBookName IsNot Nothing Then
             ' This runs after the module structure steps, and the subset is looked up by name at
             ' that point. SAT, GDT and VAL each get their own subset.
             MENU_BAL.CreateMenuOption(SubMenuRepOperativo, "Carta Porte Importados SAT", "", "SUBSET", SubSet_BAL.GetSubSetConfiguration("Subset_ImpCartaPorteSAT").Id,
@@ -305,14 +305,14 @@ Friend Class CLS_CHK_BAL
                                       Me.GetAssemblyUrl(), Me.GetAssemblyName(), "")
         End If
         ' GUARDATA
-        If Not String.IsNullOrWhiteSpace(GDTBookName) Or GDTBookName IsNot Nothing Then
+        If Not String.IsNullOrWhiteSpace(GDTBookName) AndAlso GDTBookName IsNot Nothing Then
             MENU_BAL.CreateMenuOption(SubMenuRepOperativo, "Carta Porte Importados GDT", "", "SUBSET", SubSet_BAL.GetSubSetConfiguration("Subset_ImpCartaPorteGDT").Id,
                                       LORVAVEX.EVRERA.BusinessLayer.CLS_Image.ConvertImageToByteArray(My.Resources.InsertTable_32x32, System.Drawing.Imaging.ImageFormat.Png),
                                       Me.GetAssemblyUrl(), Me.GetAssemblyName(), "")
         End If
 
         ' VALIDA-NET
-        If Not String.IsNullOrWhiteSpace(VALBookName) Or VALBookName IsNot Nothing Then
+        If Not String.IsNullOrWhiteSpace(VALBookName) AndAlso VALBookName IsNot Nothing Then
             MENU_BAL.CreateMenuOption(SubMenuRepOperativo, "Carta Porte Importados VAL", "", "SUBSET", SubSet_BAL.GetSubSetConfiguration("Subset_ImpCartaPorteVAL").Id,
                                       LORVAVEX.EVRERA.BusinessLayer.CLS_Image.ConvertImageToByteArray(My.Resources.InsertTable_32x32, System.Drawing.Imaging.ImageFormat.Png),
                                       Me.GetAssemblyUrl(), Me.GetAssemblyName(), "")
@@ -346,15 +346,15 @@ Friend Class CLS_CHK_BAL
 
         ' With none of the three modules resolved this list stays empty, and the Reportes group is
         ' still added with no items.
-        If Not String.IsNullOrWhiteSpace(AudBookName) Or AudBookName IsNot Nothing Then
+        If Not String.IsNullOrWhiteSpace(AudBookName) AndAlso AudBookName IsNot Nothing Then
             l_lstStr.Add("Carta Porte Importados SAT")
         End If
         ' GUARDATA
-        If Not String.IsNullOrWhiteSpace(GDTBookName) Or GDTBookName IsNot Nothing Then
+        If Not String.IsNullOrWhiteSpace(GDTBookName) AndAlso GDTBookName IsNot Nothing Then
             l_lstStr.Add("Carta Porte Importados GDT")
         End If
         ' VALIDA-NET
-        If Not String.IsNullOrWhiteSpace(VALBookName) Or VALBookName IsNot Nothing Then
+        If Not String.IsNullOrWhiteSpace(VALBookName) AndAlso VALBookName IsNot Nothing Then
             l_lstStr.Add("Carta Porte Importados VAL")
         End If
 

@@ -105,10 +105,9 @@ Public Class CLS_Guardata
             Return 1
 
         Catch ex As Exception
-            ' The check is on the shared SqlHelper.CHKConnections, which is assigned only after
-            ' the non-null check. A failure before that point therefore skips the rollback on this
-            ' path.
-            If SqlHelper.CHKConnections IsNot Nothing Then oChkConnections.CloseWithRollBack()
+            ' Rolls back what this call's connections opened, also when the failure came before
+            ' SqlHelper.CHKConnections was assigned.
+            If oChkConnections IsNot Nothing Then oChkConnections.CloseWithRollBack()
             ' Only the message is carried over; the original exception type and stack trace are
             ' lost.
             Throw New Exception(ex.Message)
@@ -385,11 +384,11 @@ Public Class CLS_Guardata
 
                 pathIconButtonTmp = GetResourceIcon_Path("BtnVerXML")
                 If Not String.IsNullOrEmpty(pathIconButtonTmp) AndAlso System.IO.File.Exists(pathIconButtonTmp) Then
-                    oCLS_Button.UploadIconImageFile(idIconButton, pathIconButtonTmp, gUsuario.Iniciales)
                     .IconPath = pathIconButtonTmp
                 End If
 
                 idIconButton = oCLS_Button.Save(oButtonInfo)
+                If .IconPath IsNot Nothing Then oCLS_Button.UploadIconImageFile(idIconButton, pathIconButtonTmp, gUsuario.Iniciales)
 
             End With
         End If
@@ -416,11 +415,11 @@ Public Class CLS_Guardata
 
                 pathIconButtonTmp = GetResourceIcon_Path("BtnExpXML")
                 If Not String.IsNullOrEmpty(pathIconButtonTmp) AndAlso System.IO.File.Exists(pathIconButtonTmp) Then
-                    oCLS_Button.UploadIconImageFile(idIconButton, pathIconButtonTmp, gUsuario.Iniciales)
                     .IconPath = pathIconButtonTmp
                 End If
 
                 idIconButton = oCLS_Button.Save(oButtonInfo)
+                If .IconPath IsNot Nothing Then oCLS_Button.UploadIconImageFile(idIconButton, pathIconButtonTmp, gUsuario.Iniciales)
 
             End With
         End If
@@ -447,11 +446,11 @@ Public Class CLS_Guardata
 
                 pathIconButtonTmp = GetResourceIcon_Path("BtnExpPDF")
                 If Not String.IsNullOrEmpty(pathIconButtonTmp) AndAlso System.IO.File.Exists(pathIconButtonTmp) Then
-                    oCLS_Button.UploadIconImageFile(idIconButton, pathIconButtonTmp, gUsuario.Iniciales)
                     .IconPath = pathIconButtonTmp
                 End If
 
                 idIconButton = oCLS_Button.Save(oButtonInfo)
+                If .IconPath IsNot Nothing Then oCLS_Button.UploadIconImageFile(idIconButton, pathIconButtonTmp, gUsuario.Iniciales)
 
             End With
         End If
@@ -480,11 +479,11 @@ Public Class CLS_Guardata
 
                 pathIconButtonTmp = GetResourceIcon_Path("BtnVerRPT")
                 If Not String.IsNullOrEmpty(pathIconButtonTmp) AndAlso System.IO.File.Exists(pathIconButtonTmp) Then
-                    oCLS_Button.UploadIconImageFile(idIconButton, pathIconButtonTmp, gUsuario.Iniciales)
                     .IconPath = pathIconButtonTmp
                 End If
 
                 idIconButton = oCLS_Button.Save(oButtonInfo)
+                If .IconPath IsNot Nothing Then oCLS_Button.UploadIconImageFile(idIconButton, pathIconButtonTmp, gUsuario.Iniciales)
 
             End With
         End If

@@ -108,8 +108,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
 
     ''' <summary>
     ''' Imports batches for one module until a batch returns no rows or the retry budget runs out.
-    ''' Any exception outside the loop is swallowed, so callers get no exception and no return value
-    ''' from this method; the log file is the only record.
+    ''' An exception outside the loop is thrown on to the caller.
     ''' </summary>
     Public Sub ImportXML(Modulo As eModuleName)
         Try
@@ -217,6 +216,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
             Dim bitacora5 = String.Format("Proceso Terminado. Duracion: {0} ", timer.ElapsedMilliseconds.ToString)
             IO.File.AppendAllLines(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), New String() {bitacora5})
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
@@ -560,6 +560,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                         ' with no details.
                         Dim drMedimentoHeader = bdsPedimentos.HeaderTable.NewRow()
                         drMedimentoHeader("row_guid") = row_guid
+                        drMedimentoHeader("ParentCpGuid") = id
                         bdsPedimentos.HeaderTable.Rows.Add(drMedimentoHeader)
 
                         For Each pedimento In mercancia.Pedimentos
@@ -580,6 +581,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                         ' detail row per guide.
                         Dim drGuiaIdentificacionHeader = bdsGuiasIdentificacion.HeaderTable.NewRow()
                         drGuiaIdentificacionHeader("row_guid") = row_guid
+                        drGuiaIdentificacionHeader("ParentCpGuid") = id
                         bdsGuiasIdentificacion.HeaderTable.Rows.Add(drGuiaIdentificacionHeader)
 
                         For Each GuiaIdentificacion In mercancia.GuiasIdentificacion
@@ -1117,13 +1119,11 @@ Friend Class CLS_ImportacionCartaPorte_BAL
     End Sub
 
     ''' <summary>
-    ''' Only the first element of Operadores is read. Operadores being Nothing, or an empty array,
-    ''' throws before this check can help, and the caller then discards the invoice. The check
-    ''' itself only catches a null first element.
+    ''' Only the first element of Operadores is read. An invoice without Operadores adds no rows.
     ''' </summary>
     Private Sub ParseToDataTableOperador(ByRef bdsOperador As CLS_BookDataset, CartaporteInfo As CFDLib.Entities.Complementos.CartaPorte.CartaPorte, ComprobanteId As Decimal, id As String)
         Try
-            If CartaporteInfo.FiguraTransporte.Operadores(0) IsNot Nothing Then
+            If CartaporteInfo.FiguraTransporte.Operadores?.FirstOrDefault() IsNot Nothing Then
                 For Each Operador In CartaporteInfo.FiguraTransporte.Operadores(0)
                     Dim drOperador = bdsOperador.HeaderTable.NewRow()
                     Dim row_guid As String = System.Guid.NewGuid().ToString()
@@ -1526,11 +1526,12 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                                                    Dim bdsCartaPorteMedimento = New CLS_BookDataset(MedimentoBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
                                                    Dim bdsGuiasIdentificacion = New CLS_BookDataset(GuiasIdentificacionBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
 
-                                                   ' Car, guide and pedimento headers also get a
-                                                   ' ParentCpGuid column so that Descartar can evaluate
-                                                   ' its filter on them. DataTable.Select raises when a
-                                                   ' filter names a column the table lacks, and in the
-                                                   ' catch that would end the whole batch.
+                                                   ' Car headers also get a ParentCpGuid column for the
+                                                   ' link to their rail header, guide and pedimento
+                                                   ' headers one for the invoice guid that Descartar
+                                                   ' filters on. DataTable.Select raises when a filter
+                                                   ' names a column the table lacks, and in the catch
+                                                   ' that would end the whole batch.
                                                    bdsCartaPorteTransFerroviarioCarro.HeaderTable.Columns.Add("ParentCpGuid")
                                                    bdsGuiasIdentificacion.HeaderTable.Columns.Add("ParentCpGuid")
                                                    bdsCartaPorteMedimento.HeaderTable.Columns.Add("ParentCpGuid")
@@ -1627,7 +1628,9 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                                                            Descartar(bdsCartaPorteUbicaciones, ComprobanteGuid, "ParentCpGuid")
                                                            Descartar(bdsCartaPorteTransMaritimo, ComprobanteGuid, "ParentCpGuid")
                                                            Descartar(bdsCartaPorteTransFerroviario, ComprobanteGuid, "ParentCpGuid")
-                                                           Descartar(bdsCartaPorteTransFerroviarioCarro, ComprobanteGuid, "ParentCpGuid")
+                                                           ' A car's ParentCpGuid is its rail header's row_guid;
+                                                           ' the invoice's cars share its ComprobanteId.
+                                                           Descartar(bdsCartaPorteTransFerroviarioCarro, dr("ComprobanteId").ToString(), "ComprobanteId")
                                                            Descartar(bdsCartaPorteTransAereo, ComprobanteGuid, "ParentCpGuid")
                                                            Descartar(bdsCartaPorteAutoTransporteFederal, ComprobanteGuid, "ParentCpGuid")
                                                            Descartar(bdsCartaPorteMercancia, ComprobanteGuid, "ParentCpGuid")

@@ -115,8 +115,8 @@ Public Class CLS_ValidaNet
             ' Also reached when the connection check skipped all work.
             ret = 1
         Catch ex As Exception
-            ' A rollback is attempted only when a connection set has been installed in SqlHelper.
-            If SqlHelper.CHKConnections IsNot Nothing Then
+            ' Rolls back what this call's connections opened.
+            If chkCon IsNot Nothing Then
                 chkCon.CloseWithRollBack()
             End If
 
@@ -441,13 +441,11 @@ Public Class CLS_ValidaNet
                 .ExeParameters = "&USR &PASS ICAV &UUID"
                 icono = GetResourceIcon_Path("BtnVerXML")
                 If (Not String.IsNullOrEmpty(icono) AndAlso File.Exists(icono)) Then
-                    ' ImageId is 0 for the first button. After that it holds the value returned by
-                    ' the previous button's save.
-                    oButtonDB.UploadIconImageFile(ImageId, icono, gUsuario.Iniciales)
                     .IconPath = icono
                 End If
 
                 ImageId = oButtonDB.save(oInfo)
+                If .IconPath IsNot Nothing Then oButtonDB.UploadIconImageFile(ImageId, icono, gUsuario.Iniciales)
             End If
         End With
         oInfo = New CLS_ButtonInfo
@@ -466,11 +464,11 @@ Public Class CLS_ValidaNet
                 .ExeParameters = "&USR &PASS ICAY &UUID"
                 icono = GetResourceIcon_Path("BtnExpXML")
                 If (Not String.IsNullOrEmpty(icono) AndAlso File.Exists(icono)) Then
-                    oButtonDB.UploadIconImageFile(ImageId, icono, gUsuario.Iniciales)
                     .IconPath = icono
                 End If
 
                 ImageId = oButtonDB.save(oInfo)
+                If .IconPath IsNot Nothing Then oButtonDB.UploadIconImageFile(ImageId, icono, gUsuario.Iniciales)
             End If
         End With
         oInfo = New CLS_ButtonInfo
@@ -491,11 +489,11 @@ Public Class CLS_ValidaNet
 
 
                 If (Not String.IsNullOrEmpty(icono) AndAlso File.Exists(icono)) Then
-                    oButtonDB.UploadIconImageFile(ImageId, icono, gUsuario.Iniciales)
                     .IconPath = icono
                 End If
 
                 ImageId = oButtonDB.save(oInfo)
+                If .IconPath IsNot Nothing Then oButtonDB.UploadIconImageFile(ImageId, icono, gUsuario.Iniciales)
             End If
         End With
         oInfo = New CLS_ButtonInfo
@@ -516,11 +514,11 @@ Public Class CLS_ValidaNet
 
 
                 If (Not String.IsNullOrEmpty(icono) AndAlso File.Exists(icono)) Then
-                    oButtonDB.UploadIconImageFile(ImageId, icono, gUsuario.Iniciales)
                     .IconPath = icono
                 End If
 
                 ImageId = oButtonDB.save(oInfo)
+                If .IconPath IsNot Nothing Then oButtonDB.UploadIconImageFile(ImageId, icono, gUsuario.Iniciales)
             End If
         End With
 

@@ -86,7 +86,7 @@ Namespace Classes
                 ' Version comes from the file version of the executing assembly.
                 SateliteProductVersion = FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly().Location).FileVersion
 
-                If CONFIG IsNot Nothing OrElse String.IsNullOrEmpty(CONFIG.SystemConnectionString) Then
+                If CONFIG Is Nothing OrElse String.IsNullOrEmpty(CONFIG.SystemConnectionString) Then
 
                     If String.IsNullOrWhiteSpace(Path) Then
                         CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99(FileSysName)

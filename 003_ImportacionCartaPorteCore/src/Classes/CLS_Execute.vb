@@ -46,9 +46,9 @@ Namespace Classes
             ' project's databases.
             VerifySelectProject(ParameterList)
 
-            If ParameterList Is Nothing And ParameterList.Count > 0 Then
+            If ParameterList IsNot Nothing AndAlso ParameterList.Count > 0 Then
                 Dim _forRemoveParam As String = ParameterList.Find(Function(x) x.Contains("[ProjectId="))
-                If _forRemoveParam IsNot Nothing And String.IsNullOrEmpty(_forRemoveParam) Then ParameterList.Remove(_forRemoveParam)
+                If Not String.IsNullOrEmpty(_forRemoveParam) Then ParameterList.Remove(_forRemoveParam)
             End If
 
             ' ICAA to ICAC import XML for AUDITANET, GUARDATA and VALIDANET. ICAD to ICAF register
@@ -71,8 +71,8 @@ Namespace Classes
 
                 ' Control records for all three modules are registered before any import. Each
                 ' step has its own Try, so one exception does not stop the rest, and its message
-                ' is appended to a log file in the Temp folder. The Perform methods catch their
-                ' own exceptions, so Response ends up reflecting only the last step.
+                ' is appended to that module's log file in the Temp folder. A failed step leaves
+                ' Response at FALLO; the steps after it do not turn it back to OK.
                 Case "ICAG"
                     Try
                         PerformOptionInsertAndValidateControlImportacion(CLS_Enumeradores.eModuleName.AUDITANET)
@@ -82,12 +82,12 @@ Namespace Classes
                     Try
                         PerformOptionInsertAndValidateControlImportacion(CLS_Enumeradores.eModuleName.GUARDATA)
                     Catch ex As Exception
-                        File.AppendAllLines(_pathTemp & $"\Bitacora{CLS_Enumeradores.eModuleName.AUDITANET.ToString()}.txt", {ex.Message})
+                        File.AppendAllLines(_pathTemp & $"\Bitacora{CLS_Enumeradores.eModuleName.GUARDATA.ToString()}.txt", {ex.Message})
                     End Try
                     Try
                         PerformOptionInsertAndValidateControlImportacion(CLS_Enumeradores.eModuleName.VALIDANET)
                     Catch ex As Exception
-                        File.AppendAllLines(_pathTemp & $"\Bitacora{CLS_Enumeradores.eModuleName.AUDITANET.ToString()}.txt", {ex.Message})
+                        File.AppendAllLines(_pathTemp & $"\Bitacora{CLS_Enumeradores.eModuleName.VALIDANET.ToString()}.txt", {ex.Message})
                     End Try
                     Try
                         PerformOptionImportacion(CLS_Enumeradores.eModuleName.AUDITANET)
@@ -97,12 +97,12 @@ Namespace Classes
                     Try
                         PerformOptionImportacion(CLS_Enumeradores.eModuleName.GUARDATA)
                     Catch ex As Exception
-                        File.AppendAllLines(_pathTemp & $"\Bitacora{CLS_Enumeradores.eModuleName.AUDITANET.ToString()}.txt", {ex.Message})
+                        File.AppendAllLines(_pathTemp & $"\Bitacora{CLS_Enumeradores.eModuleName.GUARDATA.ToString()}.txt", {ex.Message})
                     End Try
                     Try
                         PerformOptionImportacion(CLS_Enumeradores.eModuleName.VALIDANET)
                     Catch ex As Exception
-                        File.AppendAllLines(_pathTemp & $"\Bitacora{CLS_Enumeradores.eModuleName.AUDITANET.ToString()}.txt", {ex.Message})
+                        File.AppendAllLines(_pathTemp & $"\Bitacora{CLS_Enumeradores.eModuleName.VALIDANET.ToString()}.txt", {ex.Message})
                     End Try
 
                 ' ExecuteOption turns this into a failed Response carrying the message.
@@ -114,7 +114,8 @@ Namespace Classes
         End Sub
 
         ''' <summary>
-        ''' Only "FALLO" is reported on failure. The exception message is not kept in Response.
+        ''' A failure sets "FALLO" and is thrown on: ExecuteOption reports its message, ICAG logs it.
+        ''' Success does not replace the FALLO of an earlier ICAG step.
         ''' </summary>
         Private Sub PerformOptionImportacion(Modulo As CLS_Enumeradores.eModuleName)
 
@@ -123,19 +124,21 @@ Namespace Classes
                 ' ExecutionPath is passed so the import works relative to the same folder.
                 Dim _ImportacionBAL As New CLS_ImportacionCartaPorte_BAL With {.ExecutionPath = Me.ExecutionPath}
                 _ImportacionBAL.ImportXML(Modulo)
-                Response.OK = True
-                Response.Description = "OK"
+                If Response.Description <> "FALLO" Then
+                    Response.OK = True
+                    Response.Description = "OK"
+                End If
 
             Catch ex As Exception
                 Response.OK = False
                 Response.Description = "FALLO"
+                Throw
             End Try
 
 
         End Sub
         ''' <summary>
-        ''' Same reporting as PerformOptionImportacion: OK and "OK", or False and "FALLO" without
-        ''' the message.
+        ''' Same reporting as PerformOptionImportacion.
         ''' </summary>
         Private Sub PerformOptionInsertAndValidateControlImportacion(Modulo As CLS_Enumeradores.eModuleName)
 
@@ -143,12 +146,15 @@ Namespace Classes
 
                 Dim _ControlImportacionBAL As New CLS_ControlImportacion_BAL
                 _ControlImportacionBAL.InsertAndValidateControlImportacion(Modulo)
-                Response.OK = True
-                Response.Description = "OK"
+                If Response.Description <> "FALLO" Then
+                    Response.OK = True
+                    Response.Description = "OK"
+                End If
 
             Catch ex As Exception
                 Response.OK = False
                 Response.Description = "FALLO"
+                Throw
             End Try
         End Sub
 
@@ -189,11 +195,9 @@ Namespace Classes
                             Dim _projectWebInfo As LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService.CLS_ProjectInfo
                             _projectWebInfo = nService.GetProject(Convert.ToInt32(_valueParam))
 
-                            ' Environment.Exit ends the process, so the Return is never reached
-                            ' and ExecuteOption returns no Response.
+                            ' Unattended: ExecuteOption answers the message as a failed Response.
                             If _projectWebInfo Is Nothing Then
-                                MessageBox.Show($"No fue posible encontrar al proyecto [{_valueParam}] especificado en el Projects.sys")
-                                Environment.Exit(0) : Return
+                                Throw New Exception($"No fue posible encontrar al proyecto [{_valueParam}] especificado en el Projects.sys")
                             End If
 
 
@@ -253,10 +257,9 @@ Namespace Classes
                     CONFIG.CLAVE_SISTEMA = My.Resources.ProgramName
 
                     ' The check runs only after every CONFIG value has been replaced. If it fails,
-                    ' the process exits.
+                    ' ExecuteOption answers the message as a failed Response.
                     If Not SqlHelper.VerifyDatabaseConnection(CONFIG.SystemConnectionString) Then
-                        MessageBox.Show("No fue posible contectarse al proyecto especificado: " & _valueParam)
-                        Environment.Exit(0) : Return
+                        Throw New Exception("No fue posible contectarse al proyecto especificado: " & _valueParam)
                     End If
 
                 End If

@@ -4,7 +4,7 @@ Imports LORVAVEX.PROCNASA.BusinessLayer
 Imports LORVAVEX.PROCNASA.DataAccess
 Imports LORVAVEX.PROCNASA.GLOBAL
 
-''' <summary>The table verification: CHK (004 CLS_CHK_BAL) and one module alone (CHKA, 003 CLS_AuditaNet).
+''' <summary>The table verification: CHK (CLS_CHK_BAL of ImportacionCartaPorteCoreBusines) and one module alone (CHKA, CLS_AuditaNet).
 ''' Each test has a database of its own.</summary>
 Public Class ChkTests
     Implements IDisposable

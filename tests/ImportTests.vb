@@ -60,8 +60,8 @@ Friend Module ImportSetup
     End Function
 End Module
 
-''' <summary>A host runs ICAD and ICAA through 003's CLS_Execute on AUDITANET invoices (Carta Porte 1.0 and 2.0,
-''' one without the complement, one malformed, one 3.1 that 003 does not read, one 2.0 that fails after its rail leg),
+''' <summary>A host runs ICAD and ICAA through ImportacionCartaPorteCore's CLS_Execute on AUDITANET invoices (Carta Porte 1.0 and 2.0,
+''' one without the complement, one malformed, one 3.1 that it does not read, one 2.0 that fails after its rail leg),
 ''' then ICAG with a failing step.</summary>
 Public Class ExecuteImportTests
     Implements IDisposable
@@ -130,7 +130,7 @@ Public Class ExecuteImportTests
     End Sub
 End Class
 
-''' <summary>The exe's import (004 CLS_ImportacionCartaPorte_BAL.ImportXML) of GUARDATA invoices with Carta Porte 3.0 (air and sea),
+''' <summary>The exe's import (ImportacionCartaPorteCoreBusines' CLS_ImportacionCartaPorte_BAL.ImportXML) of GUARDATA invoices with Carta Porte 3.0 (air and sea),
 ''' 3.1 (rail and sea) and 1.0 (owner, no drivers).</summary>
 Public Class ImportXmlTests
     Implements IDisposable

@@ -7,7 +7,7 @@ Imports LORVAVEX.MINETRA.WinForms.eBook
 Imports LORVAVEX.PROCNASA.DataAccess
 Imports LORVAVEX.PROCNASA.GLOBAL
 
-''' <summary>The interfaces settings form of the invoicing satellite (001, C#).</summary>
+''' <summary>The interfaces settings form of the invoicing satellite (C#).</summary>
 Public Class SatelitesFacturakTests
     Public Sub New()
         TestDatabase.Ensure()

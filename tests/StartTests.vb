@@ -21,7 +21,7 @@ Public Class StartTests
     Public Sub LaunchLineRunsTheOptionWithoutAWindow()
         Dim db = TestDatabase.Reset("start")
         TestDatabase.Shell($"mysql -uroot {db} < ""{Path.Combine(TestDatabase.RepoRoot, "stubs", "db", "modules.sql")}""")
-        ' The SAT control book and its procedure without the verification (004's class; 003 has one of the same name).
+        ' The SAT control book and its procedure without the verification (ImportacionCartaPorteCoreBusines' class; ImportacionCartaPorteCore has one of the same name).
         Dim control = Activator.CreateInstance(Type.GetType("ImportacionCartaPorteCore.BusinessLayer.CLS_ControlImportacionSAT_BAL, ImportacionCartaPorteCoreBusines"))
         Call New CLS_Book().VerifyBookStruct(control.GetBookStructure("AuditaNet"), False)
         control.CreateSPValidAndInsert()

@@ -1,6 +1,6 @@
 ' Stands in for the outside library CartaPorteCore (its section books), which cannot be had: the base
 ' data-access classes name each section's book, the base business classes give its book structure.
-' Called members only, written from the callers (the parse methods and ProcesImport of 003/004).
+' Called members only, written from the callers (the parse methods and ProcesImport of ImportacionCartaPorteCore and ImportacionCartaPorteCoreBusines).
 Imports System.Reflection
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 

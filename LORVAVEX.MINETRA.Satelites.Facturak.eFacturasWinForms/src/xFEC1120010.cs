@@ -50,7 +50,7 @@ namespace LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms
             {
                 // Designer components are released only on an explicit Dispose, never from the
                 // finalizer path.
-                if (disposing && components is object)
+                if (disposing && components != null)
                 {
                     components.Dispose();
                 }

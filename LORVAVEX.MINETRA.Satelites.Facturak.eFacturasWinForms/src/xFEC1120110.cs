@@ -29,7 +29,7 @@ namespace LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms
             }
         }
 
-        public xFEC1120110() : base()
+        public xFEC1120110()
         {
             // The handler is attached before InitializeComponent, so it is in place before the
             // form can load.

@@ -3,8 +3,8 @@ Imports LORVAVEX.PROCNASA.BackgroundTask
 Imports ImportacionCartaPorteCore.BusinessLayer
 
 Public Class ImportCartaPorteForm
-    Private ControlImportacionBAl As New CLS_ImportacionCartaPorte_BAL
-    Private modulo As CLS_Enumeradores.eModuleName = CLS_Enumeradores.eModuleName.Auditanet
+    Private ImportacionCartaPorteBAL As New CLS_ImportacionCartaPorte_BAL
+    Private modulo As CLS_Enumeradores.eModuleName = CLS_Enumeradores.eModuleName.AUDITANET
     Private regfalt As Integer
     Dim CallBack As CLS_BackgroundCallBack
     Private RegistrosProcesados As Integer = 0
@@ -24,11 +24,11 @@ Public Class ImportCartaPorteForm
                     ' starts as Auditanet.
                     Select Case ModuloComboBoxEdit.EditValue.ToString.ToUpper
                         Case "AUDITANET (SAT)"
-                            modulo = CLS_Enumeradores.eModuleName.Auditanet
+                            modulo = CLS_Enumeradores.eModuleName.AUDITANET
                         Case "GUARDATA (ERP)"
-                            modulo = CLS_Enumeradores.eModuleName.Guardata
+                            modulo = CLS_Enumeradores.eModuleName.GUARDATA
                         Case "VALIDANET (RECIBIDAS)"
-                            modulo = CLS_Enumeradores.eModuleName.Validanet
+                            modulo = CLS_Enumeradores.eModuleName.VALIDANET
                     End Select
 
                     MarqueeProgressBarControl1.Properties.Stopped = False
@@ -42,7 +42,7 @@ Public Class ImportCartaPorteForm
                         RegistrosProcesados = 0
                         ' Counted after the validation step so that documents registered by that
                         ' step are included in the progress divisor.
-                        regfalt = ControlImportacionBAl.getCantFaltxImport(modulo)
+                        regfalt = ImportacionCartaPorteBAL.getCantFaltxImport(modulo)
                         Await Task.Run(Sub() PerformOptionImportacion(modulo))
                     Finally
                         ProgressBarControl1.EditValue = 100

@@ -27,7 +27,7 @@ Public Class xICM100010
         End If
     End Sub
 
-    Private Sub chkBarButtonItem1_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles CHKAuditaNETBarButtonItem.ItemClick
+    Private Sub CHKAuditaNETBarButtonItem_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles CHKAuditaNETBarButtonItem.ItemClick
         ExecuteOption("CHKA")
     End Sub
 

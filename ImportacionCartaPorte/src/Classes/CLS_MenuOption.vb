@@ -78,13 +78,13 @@ Namespace Classes
 					Case "ICAB"
 						PerformOptionImportacion(eModuleName.GUARDATA)
 					Case "ICAC"
-						PerformOptionImportacion(eModuleName.ValidaNet)
+						PerformOptionImportacion(eModuleName.VALIDANET)
 					Case "ICAD"
 						PerformOptionInsertAndValidateControlImportacion(eModuleName.AUDITANET)
 					Case "ICAE"
 						PerformOptionInsertAndValidateControlImportacion(eModuleName.GUARDATA)
 					Case "ICAF"
-						PerformOptionInsertAndValidateControlImportacion(eModuleName.ValidaNet)
+						PerformOptionInsertAndValidateControlImportacion(eModuleName.VALIDANET)
 					' Runs control insert/validate for all three sources, then import for all
 					' three. Each step has its own Try, so one failure does not stop the rest. A
 					' failure only appends its message as one line to its module's log file, and
@@ -103,9 +103,9 @@ Namespace Classes
 						End Try
 
 						Try
-							PerformOptionInsertAndValidateControlImportacion(eModuleName.ValidaNet)
+							PerformOptionInsertAndValidateControlImportacion(eModuleName.VALIDANET)
 						Catch ex As Exception
-							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.ValidaNet.ToString()), New String() {ex.Message})
+							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.VALIDANET.ToString()), New String() {ex.Message})
 						End Try
 
 
@@ -122,16 +122,16 @@ Namespace Classes
 						End Try
 
 						Try
-							PerformOptionImportacion(eModuleName.ValidaNet)
+							PerformOptionImportacion(eModuleName.VALIDANET)
 						Catch ex As Exception
-							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.ValidaNet.ToString()), New String() {ex.Message})
+							File.AppendAllLines(LogPath + String.Format("\Bitacora{0}.txt", eModuleName.VALIDANET.ToString()), New String() {ex.Message})
 						End Try
 					Case "ICAH"
 						VerPrintFormat(eModuleName.AUDITANET, ParameterList)
 					Case "ICAI"
 						VerPrintFormat(eModuleName.GUARDATA, ParameterList)
 					Case "ICAJ"
-						VerPrintFormat(eModuleName.ValidaNet, ParameterList)
+						VerPrintFormat(eModuleName.VALIDANET, ParameterList)
 					Case "ICAK"
 						' The form is shown modeless only if its own construction assigned an MDI
 						' parent; otherwise it is modal.
@@ -183,11 +183,11 @@ Namespace Classes
 					Case "ICAT"
 						DescargarXML(eModuleName.GUARDATA, ParameterList)
 					Case "ICAV"
-						VerXML(eModuleName.ValidaNet, ParameterList)
+						VerXML(eModuleName.VALIDANET, ParameterList)
 					Case "ICAX"
-						DescargarPDF(eModuleName.ValidaNet, ParameterList)
+						DescargarPDF(eModuleName.VALIDANET, ParameterList)
 					Case "ICAY"
-						DescargarXML(eModuleName.ValidaNet, ParameterList)
+						DescargarXML(eModuleName.VALIDANET, ParameterList)
 					Case Else
 						MessageBox.Show("ImportacionCartaPorte.EXE Opción seleccionada no existe.", "", MessageBoxButtons.OK, MessageBoxIcon.Information)
 				End Select
@@ -464,7 +464,7 @@ Namespace Classes
 		''' </summary>
 		Private Sub VerPrintFormat(ByVal Modulo As eModuleName, ParameterList As List(Of String))
 			If ParameterList.Count > 0 Then
-				Dim UUID As String = ParameterList(0).ToString()
+				Dim UUID As String = ParameterList(0)
 				' A UUID in canonical text form is 32 hex digits plus 4 hyphens, 36 characters.
 				If UUID.Length < 36 Or UUID.Length > 36 Then
 					MessageBox.Show(String.Format("El UUID: {0} No Contiene 36 carateres.", UUID))
@@ -472,8 +472,7 @@ Namespace Classes
 				End If
 				Dim ComprobanteBAL As New CLS_Comprobante_BAL
 				ComprobanteBAL.ConnectionString = CONFIG.SystemConnectionString
-				Dim Comprobante As CLS_Comprobante_Info = New CLS_Comprobante_Info
-				Comprobante = ComprobanteBAL.GetComprobante(UUID, Modulo)
+				Dim Comprobante As CLS_Comprobante_Info = ComprobanteBAL.GetComprobante(UUID, Modulo)
 				Dim ReportBAL As CLS_ReportBAL = New CLS_ReportBAL()
 				Dim ReportInfo As LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportInfo = Nothing
 				' A module outside these three leaves ReportInfo as Nothing and hits the exception
@@ -483,7 +482,7 @@ Namespace Classes
 						ReportInfo = ReportBAL.GetReport("ImportacionCartaPorteSAT")
 					Case eModuleName.GUARDATA
 						ReportInfo = ReportBAL.GetReport("ImportacionCartaPorteGDT")
-					Case eModuleName.ValidaNet
+					Case eModuleName.VALIDANET
 						ReportInfo = ReportBAL.GetReport("ImportacionCartaPorteVAL")
 				End Select
 
@@ -494,9 +493,7 @@ Namespace Classes
 				' This report path passes the comprobante id as a single positional parameter. The
 				' PDF export passes it by name as "@IDMAESTRA" instead.
 				Dim Parameters As New ArrayList()
-				Dim id As String = String.Empty
-				id = Comprobante.ID.ToString()
-				Parameters.Add(id)
+				Parameters.Add(Comprobante.ID.ToString())
 				Dim QR As New CLS_QRCodeBAL
 
 				' The QR code is built only when the comprobante carries a non-blank SelloCFDI, under the book id the module's USP_GetQRCode reads (SAT 99, GDT 98, VAL 97).
@@ -522,7 +519,7 @@ Namespace Classes
 		''' </summary>
 		Private Sub VerXML(ByVal Modulo As eModuleName, ParameterList As List(Of String))
 			If ParameterList.Count > 0 Then
-				Dim UUID As String = ParameterList(0).ToString()
+				Dim UUID As String = ParameterList(0)
 				If UUID.Length < 36 Or UUID.Length > 36 Then
 					MessageBox.Show(String.Format("El UUID: {0} No Contiene 36 carateres.", UUID))
 					Return
@@ -543,7 +540,7 @@ Namespace Classes
 
 		Private Sub DescargarPDF(ByVal Modulo As eModuleName, ParameterList As List(Of String))
 			If ParameterList.Count > 0 Then
-				Dim UUID As String = ParameterList(0).ToString()
+				Dim UUID As String = ParameterList(0)
 
 				If UUID.Length < 36 Or UUID.Length > 36 Then
 					MessageBox.Show(String.Format("El UUID: {0} No Contiene 36 carateres.", UUID))
@@ -561,8 +558,7 @@ Namespace Classes
 					filepath = Path.Combine(Path.GetDirectoryName(sfd.FileName), String.Format("{0}.PDF", UUID))
 					Dim ComprobanteBAL As New CLS_Comprobante_BAL
 					ComprobanteBAL.ConnectionString = CONFIG.SystemConnectionString
-					Dim Comprobante As CLS_Comprobante_Info = New CLS_Comprobante_Info
-					Comprobante = ComprobanteBAL.GetComprobante(UUID, Modulo)
+					Dim Comprobante As CLS_Comprobante_Info = ComprobanteBAL.GetComprobante(UUID, Modulo)
 					Dim ReportBAL As CLS_ReportBAL = New CLS_ReportBAL()
 
 					Dim ReportInfo As LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportInfo = Nothing
@@ -571,7 +567,7 @@ Namespace Classes
 							ReportInfo = ReportBAL.GetReport("ImportacionCartaPorteSAT")
 						Case eModuleName.GUARDATA
 							ReportInfo = ReportBAL.GetReport("ImportacionCartaPorteGDT")
-						Case eModuleName.ValidaNet
+						Case eModuleName.VALIDANET
 							ReportInfo = ReportBAL.GetReport("ImportacionCartaPorteVAL")
 					End Select
 
@@ -584,9 +580,7 @@ Namespace Classes
 					' The loaded RPT receives the comprobante id under the parameter name
 					' "@IDMAESTRA".
 					Dim Parameters As Hashtable = New Hashtable()
-					Dim id As String = String.Empty
-					id = Comprobante.ID.ToString()
-					Parameters.Add("@IDMAESTRA", id)
+					Parameters.Add("@IDMAESTRA", Comprobante.ID.ToString())
 					Dim QR As New CLS_QRCodeBAL
 
 					If Not IsNothing(Comprobante) Then
@@ -614,7 +608,7 @@ Namespace Classes
 		''' </summary>
 		Private Sub DescargarXML(ByVal Modulo As eModuleName, ParameterList As List(Of String))
 			If ParameterList.Count > 0 Then
-				Dim UUID As String = ParameterList(0).ToString()
+				Dim UUID As String = ParameterList(0)
 				If UUID.Length < 36 Or UUID.Length > 36 Then
 					MessageBox.Show(String.Format("El UUID: {0} No Contiene 36 carateres.", UUID))
 					Return
@@ -638,7 +632,6 @@ Namespace Classes
 					.Title = "Seleccione la ruta donde guardará el archivo XML"
 					.FileName = String.Format("{0}.XML", UUID)
 					If .ShowDialog = Windows.Forms.DialogResult.OK Then
-						XMLD = New XmlDocument()
 						' LoadXml throws on malformed XML, so nothing is written unless the text
 						' parses. The parsed document is not what gets saved; the raw string is.
 						XMLD.LoadXml(XML)
@@ -656,16 +649,16 @@ Namespace Classes
 		''' keeps its default.
 		''' </summary>
 		Private Sub PerformFormDatosEmpresa(e As ApplicationServices.StartupEventArgs)
-			Dim Dorum As Integer = 0
+			Dim DocumentNumber As Integer = 0
 			Try
 				Dim CompaniaBal As CLS_CompaniaBAL = New CLS_CompaniaBAL
 				Dim CompaniaInfo As CLS_CompaniaInfo = CompaniaBal.GetCompaniaInfo()
-				Dim OptionOwnerBAL As LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book
-				Dim BookId As Integer = OptionOwnerBAL.GetId("eFact_CompanyInfo")
-				' With no company record, or an Id of 0, Dorum stays 0 and the form opens without
+				Dim BookBAL As LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book
+				Dim BookId As Integer = BookBAL.GetId("eFact_CompanyInfo")
+				' With no company record, or an Id of 0, DocumentNumber stays 0 and the form opens without
 				' a DocumentNumber.
 				If CompaniaInfo IsNot Nothing AndAlso CompaniaInfo.Id > 0 Then
-					Dorum = CompaniaInfo.Id
+					DocumentNumber = CompaniaInfo.Id
 				End If
 
 				' The company-data form needs the "eFact_CompanyInfo" book to exist. A BookId of 0
@@ -675,8 +668,8 @@ Namespace Classes
 					Using xForm As New xEBC110014
 						With xForm
 							.BookId = BookId
-							If Dorum > 0 Then
-								.DocumentNumber = Dorum
+							If DocumentNumber > 0 Then
+								.DocumentNumber = DocumentNumber
 							End If
 
 							If e IsNot Nothing Then

@@ -118,7 +118,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
             Dim Reintentos As Integer = 3
             ' This list holds the UUIDs that failed in any earlier pass of this run. It lets the
             ' loop tell new failures from repeated ones.
-            Dim ListUnproceument = New List(Of String)
+            Dim ListUnprocessed = New List(Of String)
             Dim timer As New Stopwatch()
             timer.Start()
             ' When ExecutionPath is set, it replaces the default BaseDirectory\Temp chosen in the
@@ -138,22 +138,19 @@ Friend Class CLS_ImportacionCartaPorte_BAL
 
             While procesar = True
                 Try
-                    Dim bitacora = "INICANDO PROCESO DE IMPORTACION"
                     ' The log path is Directorio plus a backslash and the module's enum name. For
                     ' example, Directorio "C:\App\Temp" and GUARDATA give
                     ' "C:\App\Temp\BitacoraGUARDATA.txt".
-                    IO.File.AppendAllLines(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), New String() {bitacora})
+                    IO.File.AppendAllLines(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), New String() {"INICANDO PROCESO DE IMPORTACION"})
 
 
                     Dim oResult = ProcesImport(Modulo)
 
 
-                    Dim bitacorafin = "TERMINANDO PROCESO DE IMPORTACION"
-                    IO.File.AppendAllLines(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), New String() {bitacorafin})
+                    IO.File.AppendAllLines(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), New String() {"TERMINANDO PROCESO DE IMPORTACION"})
 
                     If oResult IsNot Nothing Then
-                        Dim bitacora2 = "VALIDANDO RESULTADO"
-                        IO.File.AppendAllLines(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), New String() {bitacora2})
+                        IO.File.AppendAllLines(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), New String() {"VALIDANDO RESULTADO"})
 
                         ' An ERROR result is turned into an exception so that the catch below
                         ' counts it against the retries, the same way as an exception thrown
@@ -165,18 +162,16 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                         ' The loop goes on while a batch still returns rows. A batch with zero
                         ' rows, as with "Sin Comprobantes", ends the run after this pass.
                         procesar = oResult.TotalRegisters > 0
-                        Dim bitacora6 = String.Format("procesar: {0}", procesar.ToString())
-                        IO.File.AppendAllLines(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), New String() {bitacora6})
+                        IO.File.AppendAllLines(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), New String() {String.Format("procesar: {0}", procesar.ToString())})
                         If oResult.Unprocessed.Count > 0 Then
-                            Dim bitacora4 = "EXISTE NO PROCESADOS"
-                            IO.File.AppendAllLines(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), New String() {bitacora4})
+                            IO.File.AppendAllLines(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), New String() {"EXISTE NO PROCESADOS"})
                             ' reiniciar stays True only when none of this pass's failures is new.
                             ' Every UUID seen for the first time is recorded, so that later passes
                             ' can recognise it.
                             Dim reiniciar As Boolean = True
                             For Each item As String In oResult.Unprocessed
-                                If ListUnproceument.Contains(item) = False Then
-                                    ListUnproceument.Add(item)
+                                If ListUnprocessed.Contains(item) = False Then
+                                    ListUnprocessed.Add(item)
                                     reiniciar = False
                                 End If
                             Next
@@ -196,8 +191,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                         procesar = False
                     End If
 
-                    Dim bitacora3 = "TERMINANDO"
-                    IO.File.AppendAllLines(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), New String() {bitacora3})
+                    IO.File.AppendAllLines(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), New String() {"TERMINANDO"})
                 Catch ex As Exception
                     ' The logged value is read before the decrement, so the first failure logs
                     ' "Reintentos restantes: 3".
@@ -213,8 +207,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
 
             End While
             timer.Stop()
-            Dim bitacora5 = String.Format("Proceso Terminado. Duracion: {0} ", timer.ElapsedMilliseconds.ToString)
-            IO.File.AppendAllLines(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), New String() {bitacora5})
+            IO.File.AppendAllLines(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), New String() {String.Format("Proceso Terminado. Duracion: {0} ", timer.ElapsedMilliseconds.ToString)})
         Catch ex As Exception
             Throw
         End Try
@@ -558,10 +551,10 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                         ' One pedimento header is written per goods item that has a Pedimentos
                         ' array, not one per pedimento. An empty array still produces a header
                         ' with no details.
-                        Dim drMedimentoHeader = bdsPedimentos.HeaderTable.NewRow()
-                        drMedimentoHeader("row_guid") = row_guid
-                        drMedimentoHeader("ParentCpGuid") = id
-                        bdsPedimentos.HeaderTable.Rows.Add(drMedimentoHeader)
+                        Dim drPedimentoHeader = bdsPedimentos.HeaderTable.NewRow()
+                        drPedimentoHeader("row_guid") = row_guid
+                        drPedimentoHeader("ParentCpGuid") = id
+                        bdsPedimentos.HeaderTable.Rows.Add(drPedimentoHeader)
 
                         For Each pedimento In mercancia.Pedimentos
                             Dim drPedimentos = bdsPedimentos.DetailsTable.NewRow()
@@ -1100,13 +1093,13 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                         ' break the link.
                         If figura.PartesTransporte IsNot Nothing Then
                             For Each ParteTransporte In figura.PartesTransporte
-                                Dim drOperadorPartesTransporte = bdsPropietario.DetailsTable.NewRow()
+                                Dim drPropietarioPartesTransporte = bdsPropietario.DetailsTable.NewRow()
 
-                                drOperadorPartesTransporte.BeginEdit()
-                                drOperadorPartesTransporte("parent_row_guid") = row_guid
-                                drOperadorPartesTransporte("ParteTransporteDet") = ParteTransporte.ParteTransporte
-                                drOperadorPartesTransporte.EndEdit()
-                                bdsPropietario.DetailsTable.Rows.Add(drOperadorPartesTransporte)
+                                drPropietarioPartesTransporte.BeginEdit()
+                                drPropietarioPartesTransporte("parent_row_guid") = row_guid
+                                drPropietarioPartesTransporte("ParteTransporteDet") = ParteTransporte.ParteTransporte
+                                drPropietarioPartesTransporte.EndEdit()
+                                bdsPropietario.DetailsTable.Rows.Add(drPropietarioPartesTransporte)
                             Next
                         End If
                         bdsPropietario.HeaderTable.Rows.Add(drPropietario)
@@ -1415,7 +1408,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                                                    Dim bllCartaPorteMercancia As CartaPorteCore.BusinessLayer.CLS_CartaPorteMercancia_BAL = Nothing
                                                    Dim bllCartaPorteAutoTransporteFederal As CartaPorteCore.BusinessLayer.CLS_CartaPorteAutoTransporteFederal_BAL = Nothing
                                                    Dim bllCartaPorteArrendatario As CartaPorteCore.BusinessLayer.CLS_CartaPorteArrendatario_BAL = Nothing
-                                                   Dim bllCartaPorteMedimento As CartaPorteCore.BusinessLayer.CLS_CartaPortePedimento_BAL = Nothing
+                                                   Dim bllCartaPortePedimento As CartaPorteCore.BusinessLayer.CLS_CartaPortePedimento_BAL = Nothing
                                                    Dim bllGuiasIdentificacion As CartaPorteCore.BusinessLayer.CLS_CartaPorteGuiaIdentificacion_BAL = Nothing
 
                                                    ' Each module gets its own family of BAL classes.
@@ -1435,7 +1428,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                                                            bllCartaPorteMercancia = New CLS_CartaPorteMercanciaSAT_BAL()
                                                            bllCartaPorteAutoTransporteFederal = New CLS_CartaPorteAutoTransporteFederalSAT_BAL()
                                                            bllCartaPorteArrendatario = New CLS_CartaPorteArrendatarioSAT_BAL()
-                                                           bllCartaPorteMedimento = New CLS_CartaPortePedimentoSAT_BAL()
+                                                           bllCartaPortePedimento = New CLS_CartaPortePedimentoSAT_BAL()
                                                            bllGuiasIdentificacion = New CLS_CartaPorteGuiaIdentificacionSAT_BAL
                                                        Case eModuleName.GUARDATA
                                                            bllComplemento = New CLS_ComplementoCartaPorteGDT_BAL()
@@ -1450,7 +1443,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                                                            bllCartaPorteMercancia = New CLS_CartaPorteMercanciaGDT_BAL()
                                                            bllCartaPorteAutoTransporteFederal = New CLS_CartaPorteAutoTransporteFederalGDT_BAL()
                                                            bllCartaPorteArrendatario = New CLS_CartaPorteArrendatarioGDT_BAL()
-                                                           bllCartaPorteMedimento = New CLS_CartaPortePedimentoGDT_BAL()
+                                                           bllCartaPortePedimento = New CLS_CartaPortePedimentoGDT_BAL()
                                                            bllGuiasIdentificacion = New CLS_CartaPorteGuiaIdentificacionGDT_BAL
                                                        Case eModuleName.VALIDANET
                                                            bllComplemento = New CLS_ComplementoCartaPorteVAL_BAL()
@@ -1465,7 +1458,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                                                            bllCartaPorteMercancia = New CLS_CartaPorteMercanciaVAL_BAL()
                                                            bllCartaPorteAutoTransporteFederal = New CLS_CartaPorteAutoTransporteFederalVAL_BAL()
                                                            bllCartaPorteArrendatario = New CLS_CartaPorteArrendatarioVAL_BAL()
-                                                           bllCartaPorteMedimento = New CLS_CartaPortePedimentoVAL_BAL()
+                                                           bllCartaPortePedimento = New CLS_CartaPortePedimentoVAL_BAL()
                                                            bllGuiasIdentificacion = New CLS_CartaPorteGuiaIdentificacionVAL_BAL
                                                        Case Else
                                                            Throw New Exception("")
@@ -1507,8 +1500,8 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                                                    Dim PropietarioBookId As Integer = objBook.GetId(bllCartaPortePropietario.BookName)
                                                    Dim OperadorBookId As Integer = objBook.GetId(bllCartaPorteOperador.BookName)
                                                    Dim NotificadoBookId As Integer = objBook.GetId(bllCartaPorteNotificado.BookName)
-                                                   Dim ArrendadorBookId As Integer = objBook.GetId(bllCartaPorteArrendatario.BookName)
-                                                   Dim MedimentoBookId As Integer = objBook.GetId(bllCartaPorteMedimento.BookName)
+                                                   Dim ArrendatarioBookId As Integer = objBook.GetId(bllCartaPorteArrendatario.BookName)
+                                                   Dim PedimentoBookId As Integer = objBook.GetId(bllCartaPortePedimento.BookName)
                                                    Dim GuiasIdentificacionBookId As Integer = objBook.GetId(bllGuiasIdentificacion.BookName)
 
                                                    Dim bdsComplementoCartaPorte = New CLS_BookDataset(bllComplemento.BookName(), "num_doc=0") With {.ConnectionString = ConnectionString}
@@ -1522,8 +1515,8 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                                                    Dim bdsCartaPortePropietario = New CLS_BookDataset(PropietarioBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
                                                    Dim bdsCartaPorteOperador = New CLS_BookDataset(OperadorBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
                                                    Dim bdsCartaPorteNotificado = New CLS_BookDataset(bllCartaPorteNotificado.BookName(), "num_doc=0") With {.ConnectionString = ConnectionString}
-                                                   Dim bdsCartaPorteArrendatario = New CLS_BookDataset(ArrendadorBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
-                                                   Dim bdsCartaPorteMedimento = New CLS_BookDataset(MedimentoBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
+                                                   Dim bdsCartaPorteArrendatario = New CLS_BookDataset(ArrendatarioBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
+                                                   Dim bdsCartaPortePedimento = New CLS_BookDataset(PedimentoBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
                                                    Dim bdsGuiasIdentificacion = New CLS_BookDataset(GuiasIdentificacionBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
 
                                                    ' Car headers also get a ParentCpGuid column for the
@@ -1534,7 +1527,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                                                    ' that would end the whole batch.
                                                    bdsCartaPorteTransFerroviarioCarro.HeaderTable.Columns.Add("ParentCpGuid")
                                                    bdsGuiasIdentificacion.HeaderTable.Columns.Add("ParentCpGuid")
-                                                   bdsCartaPorteMedimento.HeaderTable.Columns.Add("ParentCpGuid")
+                                                   bdsCartaPortePedimento.HeaderTable.Columns.Add("ParentCpGuid")
 
                                                    ' CpGuid on the complement headers is the key that
                                                    ' every ParentCpGuid in the other header tables
@@ -1602,7 +1595,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                                                                        ParseToDataTableTransporteFerroViario20(bdsCartaPorteTransFerroviario, bdsCartaPorteTransFerroviarioCarro, objCartaPorte.CartaPorte20, ComprobanteId, ComprobanteGuid)
                                                                        ParseToDataTableTransporteAereo20(bdsCartaPorteTransAereo, objCartaPorte.CartaPorte20, ComprobanteId, ComprobanteGuid)
                                                                        ParseToDataTableAutoTransporte20(bdsCartaPorteAutoTransporteFederal, objCartaPorte.CartaPorte20, ComprobanteId, ComprobanteGuid)
-                                                                       ParseToDataTableMercancias20(bdsCartaPorteMercancia, bdsCartaPorteMedimento, bdsGuiasIdentificacion, objCartaPorte.CartaPorte20, ComprobanteId, ComprobanteGuid)
+                                                                       ParseToDataTableMercancias20(bdsCartaPorteMercancia, bdsCartaPortePedimento, bdsGuiasIdentificacion, objCartaPorte.CartaPorte20, ComprobanteId, ComprobanteGuid)
                                                                        ParseToDataTablePropietario20(bdsCartaPortePropietario, objCartaPorte.CartaPorte20, ComprobanteId, ComprobanteGuid)
                                                                        ParseToDataTableOperador20(bdsCartaPorteOperador, objCartaPorte.CartaPorte20, ComprobanteId, ComprobanteGuid)
                                                                        ParseToDataTableNotificado20(bdsCartaPorteNotificado, objCartaPorte.CartaPorte20, ComprobanteId, ComprobanteGuid)
@@ -1638,7 +1631,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                                                            Descartar(bdsCartaPorteOperador, ComprobanteGuid, "ParentCpGuid")
                                                            Descartar(bdsCartaPorteNotificado, ComprobanteGuid, "ParentCpGuid")
                                                            Descartar(bdsCartaPorteArrendatario, ComprobanteGuid, "ParentCpGuid")
-                                                           Descartar(bdsCartaPorteMedimento, ComprobanteGuid, "ParentCpGuid")
+                                                           Descartar(bdsCartaPortePedimento, ComprobanteGuid, "ParentCpGuid")
                                                            Descartar(bdsGuiasIdentificacion, ComprobanteGuid, "ParentCpGuid")
                                                        End Try
 
@@ -1680,7 +1673,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                                                            ' be copied into PedimentosId and
                                                            ' GuiasIdentificacionId of the goods rows before
                                                            ' those rows are saved.
-                                                           If bdsCartaPorteMedimento.HeaderTable.Rows.Count > 0 Then bdsCartaPorteMedimento.Update()
+                                                           If bdsCartaPortePedimento.HeaderTable.Rows.Count > 0 Then bdsCartaPortePedimento.Update()
                                                            If bdsGuiasIdentificacion.HeaderTable.Rows.Count > 0 Then bdsGuiasIdentificacion.Update()
 
                                                            IO.File.AppendAllText(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), "UBICACIONES")
@@ -1759,7 +1752,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                                                            For i As Integer = 0 To bdsCartaPorteMercancia.HeaderTable.Rows.Count - 1
                                                                Dim drCartaPorte() As DataRow = bdsComplementoCartaPorte.HeaderTable.Select(String.Format("CpGuid='{0}'", bdsCartaPorteMercancia.HeaderTable.Rows(i)("parentCpGuid")))
                                                                bdsCartaPorteMercancia.HeaderTable.Rows(i)("CartaPorteId") = drCartaPorte(0)("num_doc")
-                                                               Dim drPedimentos() As DataRow = bdsCartaPorteMedimento.HeaderTable.Select(String.Format("row_guid='{0}'", bdsCartaPorteMercancia.HeaderTable.Rows(i)("row_guid")))
+                                                               Dim drPedimentos() As DataRow = bdsCartaPortePedimento.HeaderTable.Select(String.Format("row_guid='{0}'", bdsCartaPorteMercancia.HeaderTable.Rows(i)("row_guid")))
                                                                If drPedimentos.Length > 0 Then
                                                                    bdsCartaPorteMercancia.HeaderTable.Rows(i)("PedimentosId") = drPedimentos(0)("num_doc")
                                                                End If
@@ -1827,7 +1820,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                                                            ' the exception is rethrown. The outer catch of the
                                                            ' task turns it into an ERROR result, and ImportXML
                                                            ' counts that against its retries.
-                                                           IO.File.AppendAllText(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), String.Format("OCURRIO UN ERROR EN EL PROCESO DE iMPORTACION: {0}", ex.Message.ToString()))
+                                                           IO.File.AppendAllText(Directorio + String.Format("\Bitacora{0}.txt", Modulo.ToString()), String.Format("OCURRIO UN ERROR EN EL PROCESO DE iMPORTACION: {0}", ex.Message))
                                                            If LORVAVEX.PROCNASA.DataAccess.SqlHelper.CHKConnections IsNot Nothing Then
                                                                oCHKConnections.CloseWithRollBack()
                                                            End If
@@ -1947,7 +1940,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
             Dim bllCartaPorteMercancia As CartaPorteCore.BusinessLayer.CLS_CartaPorteMercancia_BAL = Nothing
             Dim bllCartaPorteAutoTransporteFederal As CartaPorteCore.BusinessLayer.CLS_CartaPorteAutoTransporteFederal_BAL = Nothing
             Dim bllCartaPorteArrendatario As CartaPorteCore.BusinessLayer.CLS_CartaPorteArrendatario_BAL = Nothing
-            Dim bllCartaPorteMedimento As CartaPorteCore.BusinessLayer.CLS_CartaPortePedimento_BAL = Nothing
+            Dim bllCartaPortePedimento As CartaPorteCore.BusinessLayer.CLS_CartaPortePedimento_BAL = Nothing
             Dim bllGuiasIdentificacion As CartaPorteCore.BusinessLayer.CLS_CartaPorteGuiaIdentificacion_BAL = Nothing
 
             Select Case Modulo
@@ -1964,7 +1957,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                     bllCartaPorteMercancia = New CLS_CartaPorteMercanciaSAT_BAL()
                     bllCartaPorteAutoTransporteFederal = New CLS_CartaPorteAutoTransporteFederalSAT_BAL()
                     bllCartaPorteArrendatario = New CLS_CartaPorteArrendatarioSAT_BAL()
-                    bllCartaPorteMedimento = New CLS_CartaPortePedimentoSAT_BAL()
+                    bllCartaPortePedimento = New CLS_CartaPortePedimentoSAT_BAL()
                     bllGuiasIdentificacion = New CLS_CartaPorteGuiaIdentificacionSAT_BAL
                 Case eModuleName.GUARDATA
                     bllComplemento = New CLS_ComplementoCartaPorteGDT_BAL()
@@ -1979,7 +1972,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                     bllCartaPorteMercancia = New CLS_CartaPorteMercanciaGDT_BAL()
                     bllCartaPorteAutoTransporteFederal = New CLS_CartaPorteAutoTransporteFederalGDT_BAL()
                     bllCartaPorteArrendatario = New CLS_CartaPorteArrendatarioGDT_BAL()
-                    bllCartaPorteMedimento = New CLS_CartaPortePedimentoGDT_BAL()
+                    bllCartaPortePedimento = New CLS_CartaPortePedimentoGDT_BAL()
                     bllGuiasIdentificacion = New CLS_CartaPorteGuiaIdentificacionGDT_BAL
                 Case eModuleName.VALIDANET
                     bllComplemento = New CLS_ComplementoCartaPorteVAL_BAL()
@@ -1994,7 +1987,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                     bllCartaPorteMercancia = New CLS_CartaPorteMercanciaVAL_BAL()
                     bllCartaPorteAutoTransporteFederal = New CLS_CartaPorteAutoTransporteFederalVAL_BAL()
                     bllCartaPorteArrendatario = New CLS_CartaPorteArrendatarioVAL_BAL()
-                    bllCartaPorteMedimento = New CLS_CartaPortePedimentoVAL_BAL()
+                    bllCartaPortePedimento = New CLS_CartaPortePedimentoVAL_BAL()
                     bllGuiasIdentificacion = New CLS_CartaPorteGuiaIdentificacionVAL_BAL
                 Case Else
                     Throw New Exception("")
@@ -2011,8 +2004,8 @@ Friend Class CLS_ImportacionCartaPorte_BAL
             Dim PropietarioBookId As Integer = objBook.GetId(bllCartaPortePropietario.BookName)
             Dim OperadorBookId As Integer = objBook.GetId(bllCartaPorteOperador.BookName)
             Dim NotificadoBookId As Integer = objBook.GetId(bllCartaPorteNotificado.BookName)
-            Dim ArrendadorBookId As Integer = objBook.GetId(bllCartaPorteArrendatario.BookName)
-            Dim MedimentoBookId As Integer = objBook.GetId(bllCartaPorteMedimento.BookName)
+            Dim ArrendatarioBookId As Integer = objBook.GetId(bllCartaPorteArrendatario.BookName)
+            Dim PedimentoBookId As Integer = objBook.GetId(bllCartaPortePedimento.BookName)
             Dim GuiasIdentificacionBookId As Integer = objBook.GetId(bllGuiasIdentificacion.BookName)
 
             Dim bdsComplementoCartaPorte = New CLS_BookDataset(bllComplemento.BookName(), "num_doc=0") With {.ConnectionString = ConnectionString}
@@ -2026,13 +2019,13 @@ Friend Class CLS_ImportacionCartaPorte_BAL
             Dim bdsCartaPortePropietario = New CLS_BookDataset(PropietarioBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
             Dim bdsCartaPorteOperador = New CLS_BookDataset(OperadorBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
             Dim bdsCartaPorteNotificado = New CLS_BookDataset(bllCartaPorteNotificado.BookName(), "num_doc=0") With {.ConnectionString = ConnectionString}
-            Dim bdsCartaPorteArrendatario = New CLS_BookDataset(ArrendadorBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
-            Dim bdsCartaPorteMedimento = New CLS_BookDataset(MedimentoBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
+            Dim bdsCartaPorteArrendatario = New CLS_BookDataset(ArrendatarioBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
+            Dim bdsCartaPortePedimento = New CLS_BookDataset(PedimentoBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
             Dim bdsGuiasIdentificacion = New CLS_BookDataset(GuiasIdentificacionBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
 
             bdsCartaPorteTransFerroviarioCarro.HeaderTable.Columns.Add("ParentCpGuid")
             bdsGuiasIdentificacion.HeaderTable.Columns.Add("ParentCpGuid")
-            bdsCartaPorteMedimento.HeaderTable.Columns.Add("ParentCpGuid")
+            bdsCartaPortePedimento.HeaderTable.Columns.Add("ParentCpGuid")
 
             bdsComplementoCartaPorte.HeaderTable.Columns.Add("CpGuid")
             bdsCartaPorteUbicaciones.HeaderTable.Columns.Add("ParentCpGuid")
@@ -2047,16 +2040,16 @@ Friend Class CLS_ImportacionCartaPorte_BAL
             bdsCartaPorteArrendatario.HeaderTable.Columns.Add("ParentCpGuid")
 
 
-            Dim listn As New List(Of String)
+            Dim listFiles As New List(Of String)
             Dim ofd = New OpenFileDialog
             ' If the dialog is cancelled, the list stays empty, no parsing happens, and only the
             ' three log lines below are written.
             If ofd.ShowDialog = DialogResult.OK Then
-                listn.Add(ofd.FileName)
+                listFiles.Add(ofd.FileName)
             End If
 
 
-            For Each fileName In listn
+            For Each fileName In listFiles
                 Dim ComprobanteGuid = System.Guid.NewGuid().ToString()
                 Try
 
@@ -2071,7 +2064,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
 
                         ' The generated guid is replaced with "1", so every test row, and the
                         ' Descartar calls in the catch, use "1" as the invoice key.
-                        ComprobanteGuid = CStr(1)
+                        ComprobanteGuid = "1"
                         Select Case objCartaPorte.Version
                             Case "1.0"
                                 ParseToDataTableComplementoCartaPorte(bdsComplementoCartaPorte, objCartaPorte.CartaPorte10, ComprobanteId, ComprobanteGuid)
@@ -2092,7 +2085,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                                 ParseToDataTableTransporteFerroViario20(bdsCartaPorteTransFerroviario, bdsCartaPorteTransFerroviarioCarro, objCartaPorte.CartaPorte20, ComprobanteId, ComprobanteGuid)
                                 ParseToDataTableTransporteAereo20(bdsCartaPorteTransAereo, objCartaPorte.CartaPorte20, ComprobanteId, ComprobanteGuid)
                                 ParseToDataTableAutoTransporte20(bdsCartaPorteAutoTransporteFederal, objCartaPorte.CartaPorte20, ComprobanteId, ComprobanteGuid)
-                                ParseToDataTableMercancias20(bdsCartaPorteMercancia, bdsCartaPorteMedimento, bdsGuiasIdentificacion, objCartaPorte.CartaPorte20, ComprobanteId, ComprobanteGuid)
+                                ParseToDataTableMercancias20(bdsCartaPorteMercancia, bdsCartaPortePedimento, bdsGuiasIdentificacion, objCartaPorte.CartaPorte20, ComprobanteId, ComprobanteGuid)
                                 ParseToDataTablePropietario20(bdsCartaPortePropietario, objCartaPorte.CartaPorte20, ComprobanteId, ComprobanteGuid)
                                 ParseToDataTableOperador20(bdsCartaPorteOperador, objCartaPorte.CartaPorte20, ComprobanteId, ComprobanteGuid)
                                 ParseToDataTableNotificado20(bdsCartaPorteNotificado, objCartaPorte.CartaPorte20, ComprobanteId, ComprobanteGuid)
@@ -2118,7 +2111,7 @@ Friend Class CLS_ImportacionCartaPorte_BAL
                     Descartar(bdsCartaPorteOperador, ComprobanteGuid, "ParentCpGuid")
                     Descartar(bdsCartaPorteNotificado, ComprobanteGuid, "ParentCpGuid")
                     Descartar(bdsCartaPorteArrendatario, ComprobanteGuid, "ParentCpGuid")
-                    Descartar(bdsCartaPorteMedimento, ComprobanteGuid, "ParentCpGuid")
+                    Descartar(bdsCartaPortePedimento, ComprobanteGuid, "ParentCpGuid")
                     Descartar(bdsGuiasIdentificacion, ComprobanteGuid, "ParentCpGuid")
                 End Try
 

@@ -107,14 +107,14 @@ Public Class CLS_CHK_BAL
         Dim impuesto As New CLS_CFDIImpuestoBAL
         Dim metodopago As New CLS_CFDIMetodoPagoBAL
         Dim moneda As New CLS_CFDIMonedaBAL
-        Dim patenteaduanal As New CLS_CFDINumPedimentoAduanaBAL
+        Dim numpedimentoaduana As New CLS_CFDINumPedimentoAduanaBAL
         Dim pais As New CLS_CFDIPaisBAL
-        Dim numpedimentos As New CLS_CFDIPatenteAduanalBAL
+        Dim patenteaduanal As New CLS_CFDIPatenteAduanalBAL
         Dim regimenfiscal As New CLS_CFDIRegimenFiscalBAL
         Dim tipocomprobante As New CLS_CFDITipoComprobanteBAL
         Dim tipofactor As New CLS_CFDITipoFactorBAL
         Dim tiporelacion As New CLS_CFDITipoRelacionBAL
-        Dim usocdfi As New CLS_CFDIUsoCfdiBAL
+        Dim usocfdi As New CLS_CFDIUsoCfdiBAL
 
         Dim coloniaCCE As New CLS_CCEColoniaBAL
         Dim estadoCCE As New CLS_CCEEstadoBAL
@@ -123,7 +123,7 @@ Public Class CLS_CHK_BAL
         Dim motivoTraslado As New CLS_CCEMotivoTrasladoBAL
         Dim municipio As New CLS_CCEMunicipioBAL
         Dim UnidadAduana As New CLS_CCEUnidadAduanaBAL
-        Dim subdivision As New CLS_CCEFraccionArancelariaBAL
+        Dim fraccionarancelaria As New CLS_CCEFraccionArancelariaBAL
 
         items.Add(aduana.GetBookStructure(AssemblyName))
         items.Add(claveprodserv.GetBookStructure(AssemblyName))
@@ -134,14 +134,14 @@ Public Class CLS_CHK_BAL
         items.Add(impuesto.GetBookStructure(AssemblyName))
         items.Add(metodopago.GetBookStructure(AssemblyName))
         items.Add(moneda.GetBookStructure(AssemblyName))
-        items.Add(patenteaduanal.GetBookStructure(AssemblyName))
+        items.Add(numpedimentoaduana.GetBookStructure(AssemblyName))
         items.Add(pais.GetBookStructure(AssemblyName))
-        items.Add(numpedimentos.GetBookStructure(AssemblyName))
+        items.Add(patenteaduanal.GetBookStructure(AssemblyName))
         items.Add(regimenfiscal.GetBookStructure(AssemblyName))
         items.Add(tipocomprobante.GetBookStructure(AssemblyName))
         items.Add(tipofactor.GetBookStructure(AssemblyName))
         items.Add(tiporelacion.GetBookStructure(AssemblyName))
-        items.Add(usocdfi.GetBookStructure(AssemblyName))
+        items.Add(usocfdi.GetBookStructure(AssemblyName))
 
         items.Add(coloniaCCE.GetBookStructure(AssemblyName))
         items.Add(estadoCCE.GetBookStructure(AssemblyName))
@@ -150,7 +150,7 @@ Public Class CLS_CHK_BAL
         items.Add(motivoTraslado.GetBookStructure(AssemblyName))
         items.Add(municipio.GetBookStructure(AssemblyName))
         items.Add(UnidadAduana.GetBookStructure(AssemblyName))
-        items.Add(subdivision.GetBookStructure(AssemblyName))
+        items.Add(fraccionarancelaria.GetBookStructure(AssemblyName))
 
         'Catalogos carta Porte
         items.Add(New CartaPorteCore.BusinessLayer.Catalogos.CLS_ClaveProdServCP_BAL().GetBookStructure(AssemblyName))
@@ -372,9 +372,9 @@ Public Class CLS_CHK_BAL
         Dim cls_RibbonConf As New CLS_RibbonConfiguration
         'UPDATE RIBBON
 
-        UpdateRibooName(GetAssemblyName, "Importacion Carta Porte", "Importación Carta Porte")
-        UpdateRibooName(GetAssemblyName, "Operacion", "Operación")
-        UpdateRibooName(GetAssemblyName, "Catalogos", "Catálogos")
+        UpdateRibbonName(GetAssemblyName, "Importacion Carta Porte", "Importación Carta Porte")
+        UpdateRibbonName(GetAssemblyName, "Operacion", "Operación")
+        UpdateRibbonName(GetAssemblyName, "Catalogos", "Catálogos")
 
 
         page1 = VerificationVerifyRibbon(GetAssemblyName, "Importación Carta Porte")
@@ -465,14 +465,14 @@ Public Class CLS_CHK_BAL
     ''' Returns the dbRibbonConfiguration id for this program code and description, or 0 if
     ''' there is none. It also stores the value in the result field that the callers read.
     ''' </summary>
-    Public Function VerificationVerifyRibbon(ByVal m_AssemblyName As String, ByVal name As String) As Integer
+    Public Function VerificationVerifyRibbon(ByVal programCode As String, ByVal name As String) As Integer
         Try
             Dim sql As New StringBuilder
             sql.AppendLine("declare @ProgramCode nvarchar(50);")
             sql.AppendLine("declare @Description nvarchar(200);")
             ' Values longer than the declared nvarchar sizes are cut silently on assignment,
             ' so a longer name would be compared in truncated form.
-            sql.AppendLine(String.Format("set @ProgramCode = '{0}';", SqlText(m_AssemblyName)))
+            sql.AppendLine(String.Format("set @ProgramCode = '{0}';", SqlText(programCode)))
             sql.AppendLine(String.Format("set @Description  = '{0}';", SqlText(name)))
             sql.AppendLine("declare @RecordId int;")
             ' With no match @RecordId stays NULL and the ISNULL below turns it into 0. With
@@ -494,12 +494,12 @@ Public Class CLS_CHK_BAL
     ''' Same lookup against DBNIVMEN00 by PROGRAMCODE00 and OPCION00. Callers test the result
     ''' field afterwards.
     ''' </summary>
-    Public Function VerificationName(ByVal m_AssemblyName As String, ByVal name As String) As Integer
+    Public Function VerificationName(ByVal programCode As String, ByVal name As String) As Integer
         Try
             Dim sql As New StringBuilder
             sql.AppendLine("declare @PROGRAMCODE00 nvarchar(50);")
             sql.AppendLine("declare @OPCION00 nvarchar(200);")
-            sql.AppendLine(String.Format("set @PROGRAMCODE00 = '{0}';", SqlText(m_AssemblyName)))
+            sql.AppendLine(String.Format("set @PROGRAMCODE00 = '{0}';", SqlText(programCode)))
             sql.AppendLine(String.Format("set @OPCION00 = '{0}';", SqlText(name)))
             sql.AppendLine("declare @RecordId int;")
             sql.AppendLine("select @RecordId = id from DBNIVMEN00 WHERE PROGRAMCODE00 = @PROGRAMCODE00 AND OPCION00 = @OPCION00;")
@@ -519,13 +519,13 @@ Public Class CLS_CHK_BAL
     ''' Renames one menu option and its linked ribbon captions. If no row has the old text,
     ''' nothing changes.
     ''' </summary>
-    Public Function UpdateMenuOptionName(ByVal m_AssemblyName As String, ByVal old_name As String, ByVal new_name As String) As Integer
+    Public Function UpdateMenuOptionName(ByVal programCode As String, ByVal old_name As String, ByVal new_name As String) As Integer
         Try
             Dim sql As New StringBuilder
             sql.AppendLine("declare @PROGRAMCODE00 nvarchar(50);")
             sql.AppendLine("declare @OLD_NAME nvarchar(200);")
             sql.AppendLine("declare @NEW_NAME nvarchar(200);")
-            sql.AppendLine(String.Format("set @PROGRAMCODE00 = '{0}';", SqlText(m_AssemblyName)))
+            sql.AppendLine(String.Format("set @PROGRAMCODE00 = '{0}';", SqlText(programCode)))
             sql.AppendLine(String.Format("set @OLD_NAME = '{0}';", SqlText(old_name)))
             sql.AppendLine(String.Format("set @NEW_NAME = '{0}';", SqlText(new_name)))
             sql.AppendLine("declare @ID int;")
@@ -550,13 +550,13 @@ Public Class CLS_CHK_BAL
     ''' UpdateMenuOptionName it leaves DBNIVMEN00 untouched. If there is no match, nothing
     ''' changes.
     ''' </summary>
-    Public Function UpdateRibooName(ByVal m_AssemblyName As String, ByVal old_name As String, ByVal new_name As String) As Integer
+    Public Function UpdateRibbonName(ByVal programCode As String, ByVal old_name As String, ByVal new_name As String) As Integer
         Try
             Dim sql As New StringBuilder
             sql.AppendLine("declare @ProgramCode nvarchar(50);")
             sql.AppendLine("declare @OLD_NAME nvarchar(200);")
             sql.AppendLine("declare @NEW_NAME nvarchar(200);")
-            sql.AppendLine(String.Format("set @ProgramCode = '{0}';", SqlText(m_AssemblyName)))
+            sql.AppendLine(String.Format("set @ProgramCode = '{0}';", SqlText(programCode)))
             sql.AppendLine(String.Format("set @OLD_NAME = '{0}';", SqlText(old_name)))
             sql.AppendLine(String.Format("set @NEW_NAME = '{0}';", SqlText(new_name)))
             sql.AppendLine("declare @ID int;")

@@ -20,7 +20,7 @@ Public Class CLS_ControlImportacionGDT_BAL
     Public Sub CreateSPValidAndInsert()
         Try
             Dim LtablaMaestra = New CLS_MAESTRA().GetHeaderTableName("GMAESTRA")
-            Dim Lquery As String = My.Resources.Resources.usp_ValidAndInsertControlImportacion
+            Dim Lquery As String = My.Resources.usp_ValidAndInsertControlImportacion
             ' Switching to ALTER when the procedure already exists lets this run again without
             ' a "procedure already exists" failure.
             If PROCNASA.DataAccess.SqlHelper.StoreProcedureExists("usp_ValidAndInsertControlImportacionGUARDATA") Then
@@ -40,7 +40,7 @@ Public Class CLS_ControlImportacionGDT_BAL
     Public Sub CreateSPGetXML()
         Try
             Dim LtablaMaestra = New CLS_MAESTRA().GetHeaderTableName("GMAESTRA")
-            Dim Lquery As String = My.Resources.Resources.usp_GetXML
+            Dim Lquery As String = My.Resources.usp_GetXML
             If PROCNASA.DataAccess.SqlHelper.StoreProcedureExists("usp_GetXMLGUARDATA") Then
                 Lquery = Lquery.Replace("CREATE PROCEDURE", "ALTER PROCEDURE")
             End If
@@ -53,7 +53,7 @@ Public Class CLS_ControlImportacionGDT_BAL
 
     Public Sub CreateSPUpdateImportadoControlImportacion()
         Try
-            Dim Lquery As String = My.Resources.Resources.SP_UpdateImportadoControlImportacion
+            Dim Lquery As String = My.Resources.SP_UpdateImportadoControlImportacion
             If PROCNASA.DataAccess.SqlHelper.StoreProcedureExists("SP_UpdateImportadoControlImportacionGUARDATA") Then
                 Lquery = Lquery.Replace("CREATE PROCEDURE", "ALTER PROCEDURE")
             End If
@@ -70,7 +70,7 @@ Public Class CLS_ControlImportacionGDT_BAL
     ''' </summary>
     Public Sub CreateSPGetFolAct()
         Try
-            Dim Lquery As String = My.Resources.Resources.usp_GetFolAct
+            Dim Lquery As String = My.Resources.usp_GetFolAct
             If PROCNASA.DataAccess.SqlHelper.StoreProcedureExists("GetFolAct") Then
                 Lquery = Lquery.Replace("CREATE PROCEDURE", "ALTER PROCEDURE")
             End If

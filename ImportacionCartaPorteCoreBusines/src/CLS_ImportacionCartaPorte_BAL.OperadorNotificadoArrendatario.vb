@@ -30,43 +30,43 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                     If FiguraItem.TipoFigura = "01" Then
                         ' The row stays detached until Rows.Add, so table constraints on it are
                         ' checked only at that call, not while its columns are being filled.
-                        Dim supplierRow As DataRow = bdsOperador.HeaderTable.NewRow()
+                        Dim drOperador As DataRow = bdsOperador.HeaderTable.NewRow()
                         Dim objid As Guid = Guid.NewGuid()
-                        supplierRow.BeginEdit()
+                        drOperador.BeginEdit()
                         ' Every row of this complement carries the same id in ParentCpGuid, which
                         ' is what ties operators, notified parties and lessors back to one
                         ' transport document.
-                        supplierRow("ParentCpGuid") = id
-                        supplierRow("row_guid") = objid.ToString()
+                        drOperador("ParentCpGuid") = id
+                        drOperador("row_guid") = objid.ToString()
                         ' ComprobanteId is written unchanged on every row, so all figures of one
                         ' invoice share it regardless of their role.
-                        supplierRow("ComprobanteId") = ComprobanteId
-                        supplierRow("RFC") = FiguraItem.RFCFigura
-                        supplierRow("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalFigura
-                        supplierRow("Nombre") = FiguraItem.NombreFigura
-                        supplierRow("NumRegIdTrib") = FiguraItem.NumRegIdTribFigura
-                        supplierRow("NumLicencia") = FiguraItem.NumLicencia
+                        drOperador("ComprobanteId") = ComprobanteId
+                        drOperador("RFC") = FiguraItem.RFCFigura
+                        drOperador("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalFigura
+                        drOperador("Nombre") = FiguraItem.NombreFigura
+                        drOperador("NumRegIdTrib") = FiguraItem.NumRegIdTribFigura
+                        drOperador("NumLicencia") = FiguraItem.NumLicencia
                         ' Extranjero is true only when NumRegIdTribFigura has a non-blank
                         ' character; an empty or whitespace-only value counts as domestic.
-                        supplierRow("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribFigura), False, True)
+                        drOperador("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribFigura), False, True)
                         ' With no Domicilio, the address columns are never written and keep
                         ' whatever default the table defines.
                         If Not FiguraItem.Domicilio Is Nothing Then
-                            supplierRow("Pais") = FiguraItem.Domicilio.Pais
-                            supplierRow("Calle") = FiguraItem.Domicilio.Calle
-                            supplierRow("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
-                            supplierRow("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
-                            supplierRow("Colonia") = FiguraItem.Domicilio.Colonia
-                            supplierRow("Localidad") = FiguraItem.Domicilio.Localidad
-                            supplierRow("Referencia") = FiguraItem.Domicilio.Referencia
-                            supplierRow("Municipio") = FiguraItem.Domicilio.Municipio
-                            supplierRow("Estado") = FiguraItem.Domicilio.Estado
-                            supplierRow("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
+                            drOperador("Pais") = FiguraItem.Domicilio.Pais
+                            drOperador("Calle") = FiguraItem.Domicilio.Calle
+                            drOperador("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
+                            drOperador("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
+                            drOperador("Colonia") = FiguraItem.Domicilio.Colonia
+                            drOperador("Localidad") = FiguraItem.Domicilio.Localidad
+                            drOperador("Referencia") = FiguraItem.Domicilio.Referencia
+                            drOperador("Municipio") = FiguraItem.Domicilio.Municipio
+                            drOperador("Estado") = FiguraItem.Domicilio.Estado
+                            drOperador("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
                         End If
-                        supplierRow.EndEdit()
+                        drOperador.EndEdit()
                         ' Figures added before a later one fails stay in HeaderTable; the method
                         ' does not roll back what it has already added.
-                        bdsOperador.HeaderTable.Rows.Add(supplierRow)
+                        bdsOperador.HeaderTable.Rows.Add(drOperador)
                     End If
 
                 Next
@@ -90,32 +90,32 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                 For Each FiguraItem As CFDLib.Entities.Complementos.CartaPorte30.CartaPorteTiposFigura In CartaporteInfo.FiguraTransporte
 
                     If FiguraItem.TipoFigura = "01" Then
-                        Dim supplierRow As DataRow = bdsOperador.HeaderTable.NewRow()
+                        Dim drOperador As DataRow = bdsOperador.HeaderTable.NewRow()
                         Dim objid As Guid = Guid.NewGuid()
-                        supplierRow.BeginEdit()
-                        supplierRow("ParentCpGuid") = id
-                        supplierRow("row_guid") = objid.ToString()
-                        supplierRow("ComprobanteId") = ComprobanteId
-                        supplierRow("RFC") = FiguraItem.RFCFigura
-                        supplierRow("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalFigura
-                        supplierRow("Nombre") = FiguraItem.NombreFigura
-                        supplierRow("NumRegIdTrib") = FiguraItem.NumRegIdTribFigura
-                        supplierRow("NumLicencia") = FiguraItem.NumLicencia
-                        supplierRow("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribFigura), False, True)
+                        drOperador.BeginEdit()
+                        drOperador("ParentCpGuid") = id
+                        drOperador("row_guid") = objid.ToString()
+                        drOperador("ComprobanteId") = ComprobanteId
+                        drOperador("RFC") = FiguraItem.RFCFigura
+                        drOperador("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalFigura
+                        drOperador("Nombre") = FiguraItem.NombreFigura
+                        drOperador("NumRegIdTrib") = FiguraItem.NumRegIdTribFigura
+                        drOperador("NumLicencia") = FiguraItem.NumLicencia
+                        drOperador("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribFigura), False, True)
                         If Not FiguraItem.Domicilio Is Nothing Then
-                            supplierRow("Pais") = FiguraItem.Domicilio.Pais
-                            supplierRow("Calle") = FiguraItem.Domicilio.Calle
-                            supplierRow("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
-                            supplierRow("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
-                            supplierRow("Colonia") = FiguraItem.Domicilio.Colonia
-                            supplierRow("Localidad") = FiguraItem.Domicilio.Localidad
-                            supplierRow("Referencia") = FiguraItem.Domicilio.Referencia
-                            supplierRow("Municipio") = FiguraItem.Domicilio.Municipio
-                            supplierRow("Estado") = FiguraItem.Domicilio.Estado
-                            supplierRow("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
+                            drOperador("Pais") = FiguraItem.Domicilio.Pais
+                            drOperador("Calle") = FiguraItem.Domicilio.Calle
+                            drOperador("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
+                            drOperador("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
+                            drOperador("Colonia") = FiguraItem.Domicilio.Colonia
+                            drOperador("Localidad") = FiguraItem.Domicilio.Localidad
+                            drOperador("Referencia") = FiguraItem.Domicilio.Referencia
+                            drOperador("Municipio") = FiguraItem.Domicilio.Municipio
+                            drOperador("Estado") = FiguraItem.Domicilio.Estado
+                            drOperador("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
                         End If
-                        supplierRow.EndEdit()
-                        bdsOperador.HeaderTable.Rows.Add(supplierRow)
+                        drOperador.EndEdit()
+                        bdsOperador.HeaderTable.Rows.Add(drOperador)
                     End If
 
                 Next
@@ -137,32 +137,32 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                 For Each FiguraItem As CFDLib.Entities.Complementos.CartaPorte31.CartaPorteTiposFigura In CartaporteInfo.FiguraTransporte
 
                     If FiguraItem.TipoFigura = "01" Then
-                        Dim supplierRow As DataRow = bdsOperador.HeaderTable.NewRow()
+                        Dim drOperador As DataRow = bdsOperador.HeaderTable.NewRow()
                         Dim objid As Guid = Guid.NewGuid()
-                        supplierRow.BeginEdit()
-                        supplierRow("ParentCpGuid") = id
-                        supplierRow("row_guid") = objid.ToString()
-                        supplierRow("ComprobanteId") = ComprobanteId
-                        supplierRow("RFC") = FiguraItem.RFCFigura
-                        supplierRow("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalFigura
-                        supplierRow("Nombre") = FiguraItem.NombreFigura
-                        supplierRow("NumRegIdTrib") = FiguraItem.NumRegIdTribFigura
-                        supplierRow("NumLicencia") = FiguraItem.NumLicencia
-                        supplierRow("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribFigura), False, True)
+                        drOperador.BeginEdit()
+                        drOperador("ParentCpGuid") = id
+                        drOperador("row_guid") = objid.ToString()
+                        drOperador("ComprobanteId") = ComprobanteId
+                        drOperador("RFC") = FiguraItem.RFCFigura
+                        drOperador("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalFigura
+                        drOperador("Nombre") = FiguraItem.NombreFigura
+                        drOperador("NumRegIdTrib") = FiguraItem.NumRegIdTribFigura
+                        drOperador("NumLicencia") = FiguraItem.NumLicencia
+                        drOperador("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribFigura), False, True)
                         If Not FiguraItem.Domicilio Is Nothing Then
-                            supplierRow("Pais") = FiguraItem.Domicilio.Pais
-                            supplierRow("Calle") = FiguraItem.Domicilio.Calle
-                            supplierRow("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
-                            supplierRow("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
-                            supplierRow("Colonia") = FiguraItem.Domicilio.Colonia
-                            supplierRow("Localidad") = FiguraItem.Domicilio.Localidad
-                            supplierRow("Referencia") = FiguraItem.Domicilio.Referencia
-                            supplierRow("Municipio") = FiguraItem.Domicilio.Municipio
-                            supplierRow("Estado") = FiguraItem.Domicilio.Estado
-                            supplierRow("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
+                            drOperador("Pais") = FiguraItem.Domicilio.Pais
+                            drOperador("Calle") = FiguraItem.Domicilio.Calle
+                            drOperador("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
+                            drOperador("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
+                            drOperador("Colonia") = FiguraItem.Domicilio.Colonia
+                            drOperador("Localidad") = FiguraItem.Domicilio.Localidad
+                            drOperador("Referencia") = FiguraItem.Domicilio.Referencia
+                            drOperador("Municipio") = FiguraItem.Domicilio.Municipio
+                            drOperador("Estado") = FiguraItem.Domicilio.Estado
+                            drOperador("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
                         End If
-                        supplierRow.EndEdit()
-                        bdsOperador.HeaderTable.Rows.Add(supplierRow)
+                        drOperador.EndEdit()
+                        bdsOperador.HeaderTable.Rows.Add(drOperador)
                     End If
 
                 Next
@@ -185,33 +185,33 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                 For Each FiguraItem As CFDLib.Entities.Complementos.CartaPorte.CartaPorteFiguraTransporteNotificado In CartaporteInfo.FiguraTransporte.Notificado
 
                     ' En caso de que el operador venga vacio puede ser la Version10 por lo que traslado a almacenar el operador en esta tabla de notificados
-                    Dim supplierRow As DataRow = bdsNotificado.HeaderTable.NewRow()
-                    supplierRow.BeginEdit()
-                    supplierRow("ParentCpGuid") = id
-                    supplierRow("ComprobanteId") = ComprobanteId
-                    supplierRow("RFC") = FiguraItem.RFCNotificado
-                    supplierRow("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalNotificado
-                    supplierRow("Nombre") = FiguraItem.NombreNotificado
-                    supplierRow("NumRegIdTrib") = FiguraItem.NumRegIdTribNotificado
-                    supplierRow("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribNotificado), False, True)
+                    Dim drNotificado As DataRow = bdsNotificado.HeaderTable.NewRow()
+                    drNotificado.BeginEdit()
+                    drNotificado("ParentCpGuid") = id
+                    drNotificado("ComprobanteId") = ComprobanteId
+                    drNotificado("RFC") = FiguraItem.RFCNotificado
+                    drNotificado("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalNotificado
+                    drNotificado("Nombre") = FiguraItem.NombreNotificado
+                    drNotificado("NumRegIdTrib") = FiguraItem.NumRegIdTribNotificado
+                    drNotificado("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribNotificado), False, True)
                     ' Only the original-version methods fill DomicilioEspecificado; the 2.0, 3.0
                     ' and 3.1 methods leave it at the table default even when an address is
                     ' present.
-                    supplierRow("DomicilioEspecificado") = If(FiguraItem.Domicilio Is Nothing, False, True)
+                    drNotificado("DomicilioEspecificado") = If(FiguraItem.Domicilio Is Nothing, False, True)
                     If Not FiguraItem.Domicilio Is Nothing Then
-                        supplierRow("Pais") = FiguraItem.Domicilio.Pais
-                        supplierRow("Calle") = FiguraItem.Domicilio.Calle
-                        supplierRow("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
-                        supplierRow("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
-                        supplierRow("Colonia") = FiguraItem.Domicilio.Colonia
-                        supplierRow("Localidad") = FiguraItem.Domicilio.Localidad
-                        supplierRow("Referencia") = FiguraItem.Domicilio.Referencia
-                        supplierRow("Municipio") = FiguraItem.Domicilio.Municipio
-                        supplierRow("Estado") = FiguraItem.Domicilio.Estado
-                        supplierRow("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
+                        drNotificado("Pais") = FiguraItem.Domicilio.Pais
+                        drNotificado("Calle") = FiguraItem.Domicilio.Calle
+                        drNotificado("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
+                        drNotificado("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
+                        drNotificado("Colonia") = FiguraItem.Domicilio.Colonia
+                        drNotificado("Localidad") = FiguraItem.Domicilio.Localidad
+                        drNotificado("Referencia") = FiguraItem.Domicilio.Referencia
+                        drNotificado("Municipio") = FiguraItem.Domicilio.Municipio
+                        drNotificado("Estado") = FiguraItem.Domicilio.Estado
+                        drNotificado("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
                     End If
-                    supplierRow.EndEdit()
-                    bdsNotificado.HeaderTable.Rows.Add(supplierRow)
+                    drNotificado.EndEdit()
+                    bdsNotificado.HeaderTable.Rows.Add(drNotificado)
 
                 Next
             End If
@@ -234,29 +234,29 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                     ' Any other TipoFigura in the same list is left to the operator and lessor
                     ' methods, so one figure list is read once per role.
                     If FiguraItem.TipoFigura = "04" Then
-                        Dim supplierRow As DataRow = bdsNotificado.HeaderTable.NewRow()
-                        supplierRow.BeginEdit()
-                        supplierRow("ParentCpGuid") = id
-                        supplierRow("ComprobanteId") = ComprobanteId
-                        supplierRow("RFC") = FiguraItem.RFCFigura
-                        supplierRow("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalFigura
-                        supplierRow("Nombre") = FiguraItem.NombreFigura
-                        supplierRow("NumRegIdTrib") = FiguraItem.NumRegIdTribFigura
-                        supplierRow("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribFigura), False, True)
+                        Dim drNotificado As DataRow = bdsNotificado.HeaderTable.NewRow()
+                        drNotificado.BeginEdit()
+                        drNotificado("ParentCpGuid") = id
+                        drNotificado("ComprobanteId") = ComprobanteId
+                        drNotificado("RFC") = FiguraItem.RFCFigura
+                        drNotificado("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalFigura
+                        drNotificado("Nombre") = FiguraItem.NombreFigura
+                        drNotificado("NumRegIdTrib") = FiguraItem.NumRegIdTribFigura
+                        drNotificado("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribFigura), False, True)
                         If Not FiguraItem.Domicilio Is Nothing Then
-                            supplierRow("Pais") = FiguraItem.Domicilio.Pais
-                            supplierRow("Calle") = FiguraItem.Domicilio.Calle
-                            supplierRow("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
-                            supplierRow("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
-                            supplierRow("Colonia") = FiguraItem.Domicilio.Colonia
-                            supplierRow("Localidad") = FiguraItem.Domicilio.Localidad
-                            supplierRow("Referencia") = FiguraItem.Domicilio.Referencia
-                            supplierRow("Municipio") = FiguraItem.Domicilio.Municipio
-                            supplierRow("Estado") = FiguraItem.Domicilio.Estado
-                            supplierRow("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
+                            drNotificado("Pais") = FiguraItem.Domicilio.Pais
+                            drNotificado("Calle") = FiguraItem.Domicilio.Calle
+                            drNotificado("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
+                            drNotificado("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
+                            drNotificado("Colonia") = FiguraItem.Domicilio.Colonia
+                            drNotificado("Localidad") = FiguraItem.Domicilio.Localidad
+                            drNotificado("Referencia") = FiguraItem.Domicilio.Referencia
+                            drNotificado("Municipio") = FiguraItem.Domicilio.Municipio
+                            drNotificado("Estado") = FiguraItem.Domicilio.Estado
+                            drNotificado("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
                         End If
-                        supplierRow.EndEdit()
-                        bdsNotificado.HeaderTable.Rows.Add(supplierRow)
+                        drNotificado.EndEdit()
+                        bdsNotificado.HeaderTable.Rows.Add(drNotificado)
                     End If
                 Next
             End If
@@ -274,29 +274,29 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
             If Not CartaporteInfo.FiguraTransporte Is Nothing Then
                 For Each FiguraItem As CFDLib.Entities.Complementos.CartaPorte30.CartaPorteTiposFigura In CartaporteInfo.FiguraTransporte
                     If FiguraItem.TipoFigura = "04" Then
-                        Dim supplierRow As DataRow = bdsNotificado.HeaderTable.NewRow()
-                        supplierRow.BeginEdit()
-                        supplierRow("ParentCpGuid") = id
-                        supplierRow("ComprobanteId") = ComprobanteId
-                        supplierRow("RFC") = FiguraItem.RFCFigura
-                        supplierRow("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalFigura
-                        supplierRow("Nombre") = FiguraItem.NombreFigura
-                        supplierRow("NumRegIdTrib") = FiguraItem.NumRegIdTribFigura
-                        supplierRow("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribFigura), False, True)
+                        Dim drNotificado As DataRow = bdsNotificado.HeaderTable.NewRow()
+                        drNotificado.BeginEdit()
+                        drNotificado("ParentCpGuid") = id
+                        drNotificado("ComprobanteId") = ComprobanteId
+                        drNotificado("RFC") = FiguraItem.RFCFigura
+                        drNotificado("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalFigura
+                        drNotificado("Nombre") = FiguraItem.NombreFigura
+                        drNotificado("NumRegIdTrib") = FiguraItem.NumRegIdTribFigura
+                        drNotificado("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribFigura), False, True)
                         If Not FiguraItem.Domicilio Is Nothing Then
-                            supplierRow("Pais") = FiguraItem.Domicilio.Pais
-                            supplierRow("Calle") = FiguraItem.Domicilio.Calle
-                            supplierRow("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
-                            supplierRow("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
-                            supplierRow("Colonia") = FiguraItem.Domicilio.Colonia
-                            supplierRow("Localidad") = FiguraItem.Domicilio.Localidad
-                            supplierRow("Referencia") = FiguraItem.Domicilio.Referencia
-                            supplierRow("Municipio") = FiguraItem.Domicilio.Municipio
-                            supplierRow("Estado") = FiguraItem.Domicilio.Estado
-                            supplierRow("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
+                            drNotificado("Pais") = FiguraItem.Domicilio.Pais
+                            drNotificado("Calle") = FiguraItem.Domicilio.Calle
+                            drNotificado("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
+                            drNotificado("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
+                            drNotificado("Colonia") = FiguraItem.Domicilio.Colonia
+                            drNotificado("Localidad") = FiguraItem.Domicilio.Localidad
+                            drNotificado("Referencia") = FiguraItem.Domicilio.Referencia
+                            drNotificado("Municipio") = FiguraItem.Domicilio.Municipio
+                            drNotificado("Estado") = FiguraItem.Domicilio.Estado
+                            drNotificado("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
                         End If
-                        supplierRow.EndEdit()
-                        bdsNotificado.HeaderTable.Rows.Add(supplierRow)
+                        drNotificado.EndEdit()
+                        bdsNotificado.HeaderTable.Rows.Add(drNotificado)
                     End If
                 Next
             End If
@@ -314,29 +314,29 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
             If Not CartaporteInfo.FiguraTransporte Is Nothing Then
                 For Each FiguraItem As CFDLib.Entities.Complementos.CartaPorte31.CartaPorteTiposFigura In CartaporteInfo.FiguraTransporte
                     If FiguraItem.TipoFigura = "04" Then
-                        Dim supplierRow As DataRow = bdsNotificado.HeaderTable.NewRow()
-                        supplierRow.BeginEdit()
-                        supplierRow("ParentCpGuid") = id
-                        supplierRow("ComprobanteId") = ComprobanteId
-                        supplierRow("RFC") = FiguraItem.RFCFigura
-                        supplierRow("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalFigura
-                        supplierRow("Nombre") = FiguraItem.NombreFigura
-                        supplierRow("NumRegIdTrib") = FiguraItem.NumRegIdTribFigura
-                        supplierRow("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribFigura), False, True)
+                        Dim drNotificado As DataRow = bdsNotificado.HeaderTable.NewRow()
+                        drNotificado.BeginEdit()
+                        drNotificado("ParentCpGuid") = id
+                        drNotificado("ComprobanteId") = ComprobanteId
+                        drNotificado("RFC") = FiguraItem.RFCFigura
+                        drNotificado("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalFigura
+                        drNotificado("Nombre") = FiguraItem.NombreFigura
+                        drNotificado("NumRegIdTrib") = FiguraItem.NumRegIdTribFigura
+                        drNotificado("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribFigura), False, True)
                         If Not FiguraItem.Domicilio Is Nothing Then
-                            supplierRow("Pais") = FiguraItem.Domicilio.Pais
-                            supplierRow("Calle") = FiguraItem.Domicilio.Calle
-                            supplierRow("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
-                            supplierRow("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
-                            supplierRow("Colonia") = FiguraItem.Domicilio.Colonia
-                            supplierRow("Localidad") = FiguraItem.Domicilio.Localidad
-                            supplierRow("Referencia") = FiguraItem.Domicilio.Referencia
-                            supplierRow("Municipio") = FiguraItem.Domicilio.Municipio
-                            supplierRow("Estado") = FiguraItem.Domicilio.Estado
-                            supplierRow("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
+                            drNotificado("Pais") = FiguraItem.Domicilio.Pais
+                            drNotificado("Calle") = FiguraItem.Domicilio.Calle
+                            drNotificado("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
+                            drNotificado("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
+                            drNotificado("Colonia") = FiguraItem.Domicilio.Colonia
+                            drNotificado("Localidad") = FiguraItem.Domicilio.Localidad
+                            drNotificado("Referencia") = FiguraItem.Domicilio.Referencia
+                            drNotificado("Municipio") = FiguraItem.Domicilio.Municipio
+                            drNotificado("Estado") = FiguraItem.Domicilio.Estado
+                            drNotificado("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
                         End If
-                        supplierRow.EndEdit()
-                        bdsNotificado.HeaderTable.Rows.Add(supplierRow)
+                        drNotificado.EndEdit()
+                        bdsNotificado.HeaderTable.Rows.Add(drNotificado)
                     End If
                 Next
             End If
@@ -354,32 +354,32 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
         Try
             If Not CartaporteInfo.FiguraTransporte.Arrendatario Is Nothing Then
                 For Each FiguraItem As CFDLib.Entities.Complementos.CartaPorte.CartaPorteFiguraTransporteArrendatario In CartaporteInfo.FiguraTransporte.Arrendatario
-                    Dim supplierRow As DataRow = bdsArrendatario.HeaderTable.NewRow()
-                    supplierRow.BeginEdit()
-                    supplierRow("ParentCpGuid") = id
-                    supplierRow("ComprobanteId") = ComprobanteId
-                    supplierRow("RFC") = FiguraItem.RFCArrendatario
-                    supplierRow("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalArrendatario
-                    supplierRow("Nombre") = FiguraItem.NombreArrendatario
-                    supplierRow("NumRegIdTrib") = FiguraItem.NumRegIdTribArrendatario
-                    supplierRow("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribArrendatario), False, True)
+                    Dim drArrendatario As DataRow = bdsArrendatario.HeaderTable.NewRow()
+                    drArrendatario.BeginEdit()
+                    drArrendatario("ParentCpGuid") = id
+                    drArrendatario("ComprobanteId") = ComprobanteId
+                    drArrendatario("RFC") = FiguraItem.RFCArrendatario
+                    drArrendatario("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalArrendatario
+                    drArrendatario("Nombre") = FiguraItem.NombreArrendatario
+                    drArrendatario("NumRegIdTrib") = FiguraItem.NumRegIdTribArrendatario
+                    drArrendatario("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribArrendatario), False, True)
                     ' True only when the lessor has a Domicilio element at all, whatever its
                     ' fields hold.
-                    supplierRow("DomicilioEspecificado") = If(FiguraItem.Domicilio Is Nothing, False, True)
+                    drArrendatario("DomicilioEspecificado") = If(FiguraItem.Domicilio Is Nothing, False, True)
                     If Not FiguraItem.Domicilio Is Nothing Then
-                        supplierRow("Pais") = FiguraItem.Domicilio.Pais
-                        supplierRow("Calle") = FiguraItem.Domicilio.Calle
-                        supplierRow("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
-                        supplierRow("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
-                        supplierRow("Colonia") = FiguraItem.Domicilio.Colonia
-                        supplierRow("Localidad") = FiguraItem.Domicilio.Localidad
-                        supplierRow("Referencia") = FiguraItem.Domicilio.Referencia
-                        supplierRow("Municipio") = FiguraItem.Domicilio.Municipio
-                        supplierRow("Estado") = FiguraItem.Domicilio.Estado
-                        supplierRow("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
+                        drArrendatario("Pais") = FiguraItem.Domicilio.Pais
+                        drArrendatario("Calle") = FiguraItem.Domicilio.Calle
+                        drArrendatario("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
+                        drArrendatario("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
+                        drArrendatario("Colonia") = FiguraItem.Domicilio.Colonia
+                        drArrendatario("Localidad") = FiguraItem.Domicilio.Localidad
+                        drArrendatario("Referencia") = FiguraItem.Domicilio.Referencia
+                        drArrendatario("Municipio") = FiguraItem.Domicilio.Municipio
+                        drArrendatario("Estado") = FiguraItem.Domicilio.Estado
+                        drArrendatario("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
                     End If
-                    supplierRow.EndEdit()
-                    bdsArrendatario.HeaderTable.Rows.Add(supplierRow)
+                    drArrendatario.EndEdit()
+                    bdsArrendatario.HeaderTable.Rows.Add(drArrendatario)
 
 
                 Next
@@ -399,32 +399,32 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
             If Not CartaporteInfo.FiguraTransporte Is Nothing Then
                 For Each FiguraItem As CFDLib.Entities.Complementos.CartaPorte20.CartaPorteTiposFigura In CartaporteInfo.FiguraTransporte
                     If FiguraItem.TipoFigura = "03" Then
-                        Dim supplierRow As DataRow = bdsArrendatario.HeaderTable.NewRow()
+                        Dim drArrendatario As DataRow = bdsArrendatario.HeaderTable.NewRow()
                         ' A fresh GUID per lessor figure is what groups its PartesTransporte rows;
                         ' two figures in the same complement never share a parent_row_guid.
                         Dim objid As Guid = Guid.NewGuid()
-                        supplierRow.BeginEdit()
-                        supplierRow("ParentCpGuid") = id
-                        supplierRow("row_guid") = objid.ToString()
-                        supplierRow("ComprobanteId") = ComprobanteId
-                        supplierRow("RFC") = FiguraItem.RFCFigura
-                        supplierRow("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalFigura
-                        supplierRow("Nombre") = FiguraItem.NombreFigura
-                        supplierRow("NumRegIdTrib") = FiguraItem.NumRegIdTribFigura
-                        supplierRow("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribFigura), False, True)
+                        drArrendatario.BeginEdit()
+                        drArrendatario("ParentCpGuid") = id
+                        drArrendatario("row_guid") = objid.ToString()
+                        drArrendatario("ComprobanteId") = ComprobanteId
+                        drArrendatario("RFC") = FiguraItem.RFCFigura
+                        drArrendatario("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalFigura
+                        drArrendatario("Nombre") = FiguraItem.NombreFigura
+                        drArrendatario("NumRegIdTrib") = FiguraItem.NumRegIdTribFigura
+                        drArrendatario("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribFigura), False, True)
                         If Not FiguraItem.Domicilio Is Nothing Then
-                            supplierRow("Pais") = FiguraItem.Domicilio.Pais
-                            supplierRow("Calle") = FiguraItem.Domicilio.Calle
-                            supplierRow("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
-                            supplierRow("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
-                            supplierRow("Colonia") = FiguraItem.Domicilio.Colonia
-                            supplierRow("Localidad") = FiguraItem.Domicilio.Localidad
-                            supplierRow("Referencia") = FiguraItem.Domicilio.Referencia
-                            supplierRow("Municipio") = FiguraItem.Domicilio.Municipio
-                            supplierRow("Estado") = FiguraItem.Domicilio.Estado
-                            supplierRow("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
+                            drArrendatario("Pais") = FiguraItem.Domicilio.Pais
+                            drArrendatario("Calle") = FiguraItem.Domicilio.Calle
+                            drArrendatario("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
+                            drArrendatario("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
+                            drArrendatario("Colonia") = FiguraItem.Domicilio.Colonia
+                            drArrendatario("Localidad") = FiguraItem.Domicilio.Localidad
+                            drArrendatario("Referencia") = FiguraItem.Domicilio.Referencia
+                            drArrendatario("Municipio") = FiguraItem.Domicilio.Municipio
+                            drArrendatario("Estado") = FiguraItem.Domicilio.Estado
+                            drArrendatario("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
                         End If
-                        supplierRow.EndEdit()
+                        drArrendatario.EndEdit()
 
                         ' A figure with no PartesTransporte still gets its header row, just with
                         ' no detail rows under it.
@@ -448,7 +448,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                         ' The header row is added only after all its detail rows, so if a detail
                         ' add throws, the detail rows already added stay in DetailsTable while
                         ' this header never reaches HeaderTable.
-                        bdsArrendatario.HeaderTable.Rows.Add(supplierRow)
+                        bdsArrendatario.HeaderTable.Rows.Add(drArrendatario)
                     End If
 
                 Next
@@ -468,30 +468,30 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
             If Not CartaporteInfo.FiguraTransporte Is Nothing Then
                 For Each FiguraItem As CFDLib.Entities.Complementos.CartaPorte30.CartaPorteTiposFigura In CartaporteInfo.FiguraTransporte
                     If FiguraItem.TipoFigura = "03" Then
-                        Dim supplierRow As DataRow = bdsArrendatario.HeaderTable.NewRow()
+                        Dim drArrendatario As DataRow = bdsArrendatario.HeaderTable.NewRow()
                         Dim objid As Guid = Guid.NewGuid()
-                        supplierRow.BeginEdit()
-                        supplierRow("ParentCpGuid") = id
-                        supplierRow("row_guid") = objid.ToString()
-                        supplierRow("ComprobanteId") = ComprobanteId
-                        supplierRow("RFC") = FiguraItem.RFCFigura
-                        supplierRow("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalFigura
-                        supplierRow("Nombre") = FiguraItem.NombreFigura
-                        supplierRow("NumRegIdTrib") = FiguraItem.NumRegIdTribFigura
-                        supplierRow("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribFigura), False, True)
+                        drArrendatario.BeginEdit()
+                        drArrendatario("ParentCpGuid") = id
+                        drArrendatario("row_guid") = objid.ToString()
+                        drArrendatario("ComprobanteId") = ComprobanteId
+                        drArrendatario("RFC") = FiguraItem.RFCFigura
+                        drArrendatario("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalFigura
+                        drArrendatario("Nombre") = FiguraItem.NombreFigura
+                        drArrendatario("NumRegIdTrib") = FiguraItem.NumRegIdTribFigura
+                        drArrendatario("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribFigura), False, True)
                         If Not FiguraItem.Domicilio Is Nothing Then
-                            supplierRow("Pais") = FiguraItem.Domicilio.Pais
-                            supplierRow("Calle") = FiguraItem.Domicilio.Calle
-                            supplierRow("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
-                            supplierRow("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
-                            supplierRow("Colonia") = FiguraItem.Domicilio.Colonia
-                            supplierRow("Localidad") = FiguraItem.Domicilio.Localidad
-                            supplierRow("Referencia") = FiguraItem.Domicilio.Referencia
-                            supplierRow("Municipio") = FiguraItem.Domicilio.Municipio
-                            supplierRow("Estado") = FiguraItem.Domicilio.Estado
-                            supplierRow("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
+                            drArrendatario("Pais") = FiguraItem.Domicilio.Pais
+                            drArrendatario("Calle") = FiguraItem.Domicilio.Calle
+                            drArrendatario("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
+                            drArrendatario("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
+                            drArrendatario("Colonia") = FiguraItem.Domicilio.Colonia
+                            drArrendatario("Localidad") = FiguraItem.Domicilio.Localidad
+                            drArrendatario("Referencia") = FiguraItem.Domicilio.Referencia
+                            drArrendatario("Municipio") = FiguraItem.Domicilio.Municipio
+                            drArrendatario("Estado") = FiguraItem.Domicilio.Estado
+                            drArrendatario("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
                         End If
-                        supplierRow.EndEdit()
+                        drArrendatario.EndEdit()
 
                         If Not FiguraItem.PartesTransporte Is Nothing Then
 
@@ -506,7 +506,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
 
                         End If
 
-                        bdsArrendatario.HeaderTable.Rows.Add(supplierRow)
+                        bdsArrendatario.HeaderTable.Rows.Add(drArrendatario)
                     End If
 
                 Next
@@ -526,30 +526,30 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
             If Not CartaporteInfo.FiguraTransporte Is Nothing Then
                 For Each FiguraItem As CFDLib.Entities.Complementos.CartaPorte31.CartaPorteTiposFigura In CartaporteInfo.FiguraTransporte
                     If FiguraItem.TipoFigura = "03" Then
-                        Dim supplierRow As DataRow = bdsArrendatario.HeaderTable.NewRow()
+                        Dim drArrendatario As DataRow = bdsArrendatario.HeaderTable.NewRow()
                         Dim objid As Guid = Guid.NewGuid()
-                        supplierRow.BeginEdit()
-                        supplierRow("ParentCpGuid") = id
-                        supplierRow("row_guid") = objid.ToString()
-                        supplierRow("ComprobanteId") = ComprobanteId
-                        supplierRow("RFC") = FiguraItem.RFCFigura
-                        supplierRow("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalFigura
-                        supplierRow("Nombre") = FiguraItem.NombreFigura
-                        supplierRow("NumRegIdTrib") = FiguraItem.NumRegIdTribFigura
-                        supplierRow("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribFigura), False, True)
+                        drArrendatario.BeginEdit()
+                        drArrendatario("ParentCpGuid") = id
+                        drArrendatario("row_guid") = objid.ToString()
+                        drArrendatario("ComprobanteId") = ComprobanteId
+                        drArrendatario("RFC") = FiguraItem.RFCFigura
+                        drArrendatario("ResidenciaFiscal") = FiguraItem.ResidenciaFiscalFigura
+                        drArrendatario("Nombre") = FiguraItem.NombreFigura
+                        drArrendatario("NumRegIdTrib") = FiguraItem.NumRegIdTribFigura
+                        drArrendatario("Extranjero") = If(String.IsNullOrWhiteSpace(FiguraItem.NumRegIdTribFigura), False, True)
                         If Not FiguraItem.Domicilio Is Nothing Then
-                            supplierRow("Pais") = FiguraItem.Domicilio.Pais
-                            supplierRow("Calle") = FiguraItem.Domicilio.Calle
-                            supplierRow("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
-                            supplierRow("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
-                            supplierRow("Colonia") = FiguraItem.Domicilio.Colonia
-                            supplierRow("Localidad") = FiguraItem.Domicilio.Localidad
-                            supplierRow("Referencia") = FiguraItem.Domicilio.Referencia
-                            supplierRow("Municipio") = FiguraItem.Domicilio.Municipio
-                            supplierRow("Estado") = FiguraItem.Domicilio.Estado
-                            supplierRow("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
+                            drArrendatario("Pais") = FiguraItem.Domicilio.Pais
+                            drArrendatario("Calle") = FiguraItem.Domicilio.Calle
+                            drArrendatario("NumeroExterior") = FiguraItem.Domicilio.NumeroExterior
+                            drArrendatario("NumeroInterior") = FiguraItem.Domicilio.NumeroInterior
+                            drArrendatario("Colonia") = FiguraItem.Domicilio.Colonia
+                            drArrendatario("Localidad") = FiguraItem.Domicilio.Localidad
+                            drArrendatario("Referencia") = FiguraItem.Domicilio.Referencia
+                            drArrendatario("Municipio") = FiguraItem.Domicilio.Municipio
+                            drArrendatario("Estado") = FiguraItem.Domicilio.Estado
+                            drArrendatario("CodigoPostal") = FiguraItem.Domicilio.CodigoPostal
                         End If
-                        supplierRow.EndEdit()
+                        drArrendatario.EndEdit()
 
                         If Not FiguraItem.PartesTransporte Is Nothing Then
 
@@ -564,7 +564,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
 
                         End If
 
-                        bdsArrendatario.HeaderTable.Rows.Add(supplierRow)
+                        bdsArrendatario.HeaderTable.Rows.Add(drArrendatario)
                     End If
 
                 Next

@@ -38,7 +38,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
             Dim myTransporteMaritimoBAL As CLS_CartaPorteTransporteMaritimo_BAL = Nothing
             Dim myTransporteFerroviarioBAL As CLS_CartaPorteTransporteFerroviario_BAL = Nothing
             Dim myTransporteFerroviarioCarroBAL As CLS_CartaPorteTransporteFerroviarioCarro_BAL = Nothing
-            Dim myTransporteAireoBAL As CLS_CartaPorteTransporteAereo_BAL = Nothing
+            Dim myTransporteAereoBAL As CLS_CartaPorteTransporteAereo_BAL = Nothing
             Dim myPropietarioBAL As CLS_CartaPortePropietario_BAL = Nothing
             Dim myOperadorBAL As CLS_CartaPorteOperador_BAL = Nothing
             Dim myNotificadoBAL As CLS_CartaPorteNotificado_BAL = Nothing
@@ -46,10 +46,10 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
             Dim myAutoTransporteFederalBAL As CLS_CartaPorteAutoTransporteFederal_BAL = Nothing
             Dim myArrendatarioBAL As CLS_CartaPorteArrendatario_BAL = Nothing
             Dim myPedimentoBAL As CLS_CartaPortePedimento_BAL = Nothing
-            Dim myGuiaIdentificacionhBAL As CLS_CartaPorteGuiaIdentificacion_BAL = Nothing
+            Dim myGuiaIdentificacionBAL As CLS_CartaPorteGuiaIdentificacion_BAL = Nothing
             Dim myDocumentacionAduaneraBAL As CLS_CartaPorteDocumentacionAduanera_BAL = Nothing
             Dim myRemolqueBAL As CLS_CartaPorteRemolqueCCP_BAL = Nothing
-            Dim myRegAduanaenBAL As CLS_CartaPorteRegimenAduaneroCCP_BAL = Nothing
+            Dim myRegimenAduaneroBAL As CLS_CartaPorteRegimenAduaneroCCP_BAL = Nothing
 
             ' Any module outside these three throws. The outer Catch turns that into an ERROR
             ' result.
@@ -63,7 +63,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                     myTransporteFerroviarioBAL = New CLS_CartaPorteTransporteFerroviarioSAT_BAL
 
                     myTransporteFerroviarioCarroBAL = New CLS_CartaPorteTransporteFerroviarioCarroSAT_BAL
-                    myTransporteAireoBAL = New CLS_CartaPorteTransporteAereoSAT_BAL
+                    myTransporteAereoBAL = New CLS_CartaPorteTransporteAereoSAT_BAL
                     myPropietarioBAL = New CLS_CartaPortePropietarioSAT_BAL
                     myOperadorBAL = New CLS_CartaPorteOperadorSAT_BAL
                     myNotificadoBAL = New CLS_CartaPorteNotificadoSAT_BAL
@@ -73,10 +73,10 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
 
 
                     myPedimentoBAL = New CLS_CartaPortePedimentoSAT_BAL
-                    myGuiaIdentificacionhBAL = New CLS_CartaPorteGuiaIdentificacionSAT_BAL
+                    myGuiaIdentificacionBAL = New CLS_CartaPorteGuiaIdentificacionSAT_BAL
                     myDocumentacionAduaneraBAL = New CLS_CartaPorteDocumentacionAduaneraSAT_BAL
                     myRemolqueBAL = New CLS_CartaPorteRemolqueCCPSAT_BAL
-                    myRegAduanaenBAL = New CLS_CartaPorteRegimenAduaneroCCPSAT_BAL
+                    myRegimenAduaneroBAL = New CLS_CartaPorteRegimenAduaneroCCPSAT_BAL
 
                 Case General.CLS_Enumeradores.eModuleName.GUARDATA
                     myCartaPorteBAL = New CLS_ComplementoCartaPorteGDT_BAL
@@ -87,7 +87,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                     myTransporteFerroviarioBAL = New CLS_CartaPorteTransporteFerroviarioGDT_BAL
 
                     myTransporteFerroviarioCarroBAL = New CLS_CartaPorteTransporteFerroviarioCarroGDT_BAL
-                    myTransporteAireoBAL = New CLS_CartaPorteTransporteAereoGDT_BAL
+                    myTransporteAereoBAL = New CLS_CartaPorteTransporteAereoGDT_BAL
                     myPropietarioBAL = New CLS_CartaPortePropietarioGDT_BAL
                     myOperadorBAL = New CLS_CartaPorteOperadorGDT_BAL
                     myNotificadoBAL = New CLS_CartaPorteNotificadoGDT_BAL
@@ -97,10 +97,10 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
 
 
                     myPedimentoBAL = New CLS_CartaPortePedimentoGDT_BAL
-                    myGuiaIdentificacionhBAL = New CLS_CartaPorteGuiaIdentificacionGDT_BAL
+                    myGuiaIdentificacionBAL = New CLS_CartaPorteGuiaIdentificacionGDT_BAL
                     myDocumentacionAduaneraBAL = New CLS_CartaPorteDocumentacionAduaneraGDT_BAL
                     myRemolqueBAL = New CLS_CartaPorteRemolqueCCPGDT_BAL
-                    myRegAduanaenBAL = New CLS_CartaPorteRegimenAduaneroCCPGDT_BAL
+                    myRegimenAduaneroBAL = New CLS_CartaPorteRegimenAduaneroCCPGDT_BAL
 
                 Case General.CLS_Enumeradores.eModuleName.VALIDANET
                     myCartaPorteBAL = New CLS_ComplementoCartaPorteVAL_BAL
@@ -111,7 +111,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                     myTransporteFerroviarioBAL = New CLS_CartaPorteTransporteFerroviarioVAL_BAL
 
                     myTransporteFerroviarioCarroBAL = New CLS_CartaPorteTransporteFerroviarioCarroVAL_BAL
-                    myTransporteAireoBAL = New CLS_CartaPorteTransporteAereoVAL_BAL
+                    myTransporteAereoBAL = New CLS_CartaPorteTransporteAereoVAL_BAL
                     myPropietarioBAL = New CLS_CartaPortePropietarioVAL_BAL
                     myOperadorBAL = New CLS_CartaPorteOperadorVAL_BAL
                     myNotificadoBAL = New CLS_CartaPorteNotificadoVAL_BAL
@@ -120,10 +120,10 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                     myArrendatarioBAL = New CLS_CartaPorteArrendatarioVAL_BAL
 
                     myPedimentoBAL = New CLS_CartaPortePedimentoVAL_BAL
-                    myGuiaIdentificacionhBAL = New CLS_CartaPorteGuiaIdentificacionVAL_BAL
+                    myGuiaIdentificacionBAL = New CLS_CartaPorteGuiaIdentificacionVAL_BAL
                     myDocumentacionAduaneraBAL = New CLS_CartaPorteDocumentacionAduaneraVAL_BAL
                     myRemolqueBAL = New CLS_CartaPorteRemolqueCCPVAL_BAL
-                    myRegAduanaenBAL = New CLS_CartaPorteRegimenAduaneroCCPVAL_BAL
+                    myRegimenAduaneroBAL = New CLS_CartaPorteRegimenAduaneroCCPVAL_BAL
                 Case Else
                     Throw New Exception("")
             End Select
@@ -162,7 +162,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
 
             Dim CFDIBookBAL As New CLS_Book
             ' This id is read from myMercanciaBAL and used for the Mercancias dataset below.
-            Dim cartaPorteBookId As Integer = CFDIBookBAL.GetId(myMercanciaBAL.BookName)
+            Dim myMercanciaBookId As Integer = CFDIBookBAL.GetId(myMercanciaBAL.BookName)
             Dim myTransporteMaritimoBookId As Integer = CFDIBookBAL.GetId(myTransporteMaritimoBAL.BookName)
             Dim myTransporteFerroviarioBookId As Integer = CFDIBookBAL.GetId(myTransporteFerroviarioBAL.BookName)
             Dim myTransporteFerroviarioCarroBookId As Integer = CFDIBookBAL.GetId(myTransporteFerroviarioCarroBAL.BookName)
@@ -173,7 +173,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
             Dim myArrendatarioBookId As Integer = CFDIBookBAL.GetId(myArrendatarioBAL.BookName)
 
             Dim myPedimentoBookId As Integer = CFDIBookBAL.GetId(myPedimentoBAL.BookName)
-            Dim myGuiaIdentificacionhBookId As Integer = CFDIBookBAL.GetId(myGuiaIdentificacionhBAL.BookName)
+            Dim myGuiaIdentificacionBookId As Integer = CFDIBookBAL.GetId(myGuiaIdentificacionBAL.BookName)
             Dim myDocumentacionAduaneraBookId As Integer = CFDIBookBAL.GetId(myDocumentacionAduaneraBAL.BookName)
 
             Dim myRemolqueBookId As Integer = CFDIBookBAL.GetId(myRemolqueBAL.BookName)
@@ -185,19 +185,19 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
             Dim myTransporteMaritimoDataSet As New CLS_BookDataset(myTransporteMaritimoBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
             Dim myTransporteFerroViarioDataSet As New CLS_BookDataset(myTransporteFerroviarioBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
             Dim myTransporteFerroViarioCarroDataSet As New CLS_BookDataset(myTransporteFerroviarioCarroBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
-            Dim myTransporteAireoDataSet As New CLS_BookDataset(myTransporteAireoBAL.BookName, "num_doc=0") With {.ConnectionString = ConnectionString}
+            Dim myTransporteAereoDataSet As New CLS_BookDataset(myTransporteAereoBAL.BookName, "num_doc=0") With {.ConnectionString = ConnectionString}
             Dim myTransporteFederalDataSet As New CLS_BookDataset(myAutoTransporteFederalBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
-            Dim myMercanciasDataSet As New CLS_BookDataset(cartaPorteBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
+            Dim myMercanciasDataSet As New CLS_BookDataset(myMercanciaBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
             Dim myPropietarioDataSet As New CLS_BookDataset(myPropietarioBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
             Dim myNotificadoDataSet As New CLS_BookDataset(myNotificadoBAL.BookName, "num_doc=0") With {.ConnectionString = ConnectionString}
             Dim myArrendatarioDataSet As New CLS_BookDataset(myArrendatarioBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
             Dim myOperadorDataSet As New CLS_BookDataset(myOperadorBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
 
             Dim myPedimentosDataSet As New CLS_BookDataset(myPedimentoBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
-            Dim myGuiaIdentificacionDataSet As New CLS_BookDataset(myGuiaIdentificacionhBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
+            Dim myGuiaIdentificacionDataSet As New CLS_BookDataset(myGuiaIdentificacionBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
             Dim myDocumentacionAduaneraDataSet As New CLS_BookDataset(myDocumentacionAduaneraBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
             Dim myRemolqueDataSet As New CLS_BookDataset(myRemolqueBookId, "num_doc=0", "", True) With {.ConnectionString = ConnectionString}
-            Dim myRegimenesDataSet As New CLS_BookDataset(myRegAduanaenBAL.BookName, "num_doc=0") With {.ConnectionString = ConnectionString}
+            Dim myRegimenesDataSet As New CLS_BookDataset(myRegimenAduaneroBAL.BookName, "num_doc=0") With {.ConnectionString = ConnectionString}
 
             ' These columns are added only to the in-memory tables. They carry the parent link
             ' used by the discard step and by the linking loops before any database id exists.
@@ -217,7 +217,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
             myTransporteMaritimoDataSet.HeaderTable.Columns.Add("ParentCpGuid")
             myTransporteFerroViarioDataSet.HeaderTable.Columns.Add("ParentCpGuid")
             myTransporteFerroViarioCarroDataSet.HeaderTable.Columns.Add("ParentCpGuid")
-            myTransporteAireoDataSet.HeaderTable.Columns.Add("ParentCpGuid")
+            myTransporteAereoDataSet.HeaderTable.Columns.Add("ParentCpGuid")
             myMercanciasDataSet.HeaderTable.Columns.Add("ParentCpGuid")
             myTransporteFederalDataSet.HeaderTable.Columns.Add("ParentCpGuid")
 
@@ -265,7 +265,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
 
                                 ParseToDataTableTransporteMaritimo(myTransporteMaritimoDataSet, myCFDI_CartaPorte.CartaPorte10, comprobanteId, currentCartaPorteGuid)
                                 ParseToDataTableTransporteFerroViario(myTransporteFerroViarioDataSet, myTransporteFerroViarioCarroDataSet, myCFDI_CartaPorte.CartaPorte10, comprobanteId, currentCartaPorteGuid)
-                                ParseToDataTableTransporteAereo(myTransporteAireoDataSet, myCFDI_CartaPorte.CartaPorte10, comprobanteId, currentCartaPorteGuid)
+                                ParseToDataTableTransporteAereo(myTransporteAereoDataSet, myCFDI_CartaPorte.CartaPorte10, comprobanteId, currentCartaPorteGuid)
                                 ParseToDataTableTransporteFederal(myTransporteFederalDataSet, myCFDI_CartaPorte.CartaPorte10, comprobanteId, currentCartaPorteGuid)
                                 ParseToDataTableMercancias(myMercanciasDataSet, myCFDI_CartaPorte.CartaPorte10, comprobanteId, currentCartaPorteGuid)
                                 ParseToDataTablePropietario(myPropietarioDataSet, myCFDI_CartaPorte.CartaPorte10, comprobanteId, currentCartaPorteGuid)
@@ -281,7 +281,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
 
                                 ParseToDataTableTransporteMaritimo20(myTransporteMaritimoDataSet, myCFDI_CartaPorte.CartaPorte20, comprobanteId, currentCartaPorteGuid)
                                 ParseToDataTableTransporteFerroViario20(myTransporteFerroViarioDataSet, myTransporteFerroViarioCarroDataSet, myCFDI_CartaPorte.CartaPorte20, comprobanteId, currentCartaPorteGuid)
-                                ParseToDataTableTransporteAereo20(myTransporteAireoDataSet, myCFDI_CartaPorte.CartaPorte20, comprobanteId, currentCartaPorteGuid)
+                                ParseToDataTableTransporteAereo20(myTransporteAereoDataSet, myCFDI_CartaPorte.CartaPorte20, comprobanteId, currentCartaPorteGuid)
                                 ParseToDataTableAutoTransporte20(myTransporteFederalDataSet, myCFDI_CartaPorte.CartaPorte20, comprobanteId, currentCartaPorteGuid)
                                 ParseToDataTableMercancias20(myMercanciasDataSet, myPedimentosDataSet, myGuiaIdentificacionDataSet, myCFDI_CartaPorte.CartaPorte20, comprobanteId, currentCartaPorteGuid)
                                 ParseToDataTablePropietario20(myPropietarioDataSet, myCFDI_CartaPorte.CartaPorte20, comprobanteId, currentCartaPorteGuid)
@@ -297,7 +297,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
 
                                 ParseToDataTableTransporteMaritimo30(myTransporteMaritimoDataSet, myRemolqueDataSet, myCFDI_CartaPorte.CartaPorte30, comprobanteId, currentCartaPorteGuid)
                                 ParseToDataTableTransporteFerroViario30(myTransporteFerroViarioDataSet, myTransporteFerroViarioCarroDataSet, myCFDI_CartaPorte.CartaPorte30, comprobanteId, currentCartaPorteGuid)
-                                ParseToDataTableTransporteAereo30(myTransporteAireoDataSet, myCFDI_CartaPorte.CartaPorte30, comprobanteId, currentCartaPorteGuid)
+                                ParseToDataTableTransporteAereo30(myTransporteAereoDataSet, myCFDI_CartaPorte.CartaPorte30, comprobanteId, currentCartaPorteGuid)
                                 ParseToDataTableAutoTransporte30(myTransporteFederalDataSet, myCFDI_CartaPorte.CartaPorte30, comprobanteId, currentCartaPorteGuid)
                                 ParseToDataTableMercancias30(myMercanciasDataSet, myDocumentacionAduaneraDataSet, myGuiaIdentificacionDataSet, myCFDI_CartaPorte.CartaPorte30, comprobanteId, currentCartaPorteGuid)
                                 ParseToDataTablePropietario30(myPropietarioDataSet, myCFDI_CartaPorte.CartaPorte30, comprobanteId, currentCartaPorteGuid)
@@ -313,7 +313,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
 
                                 ParseToDataTableTransporteMaritimo31(myTransporteMaritimoDataSet, myRemolqueDataSet, myCFDI_CartaPorte.CartaPorte31, comprobanteId, currentCartaPorteGuid)
                                 ParseToDataTableTransporteFerroViario31(myTransporteFerroViarioDataSet, myTransporteFerroViarioCarroDataSet, myCFDI_CartaPorte.CartaPorte31, comprobanteId, currentCartaPorteGuid)
-                                ParseToDataTableTransporteAereo31(myTransporteAireoDataSet, myCFDI_CartaPorte.CartaPorte31, comprobanteId, currentCartaPorteGuid)
+                                ParseToDataTableTransporteAereo31(myTransporteAereoDataSet, myCFDI_CartaPorte.CartaPorte31, comprobanteId, currentCartaPorteGuid)
                                 ParseToDataTableAutoTransporte31(myTransporteFederalDataSet, myCFDI_CartaPorte.CartaPorte31, comprobanteId, currentCartaPorteGuid)
                                 ParseToDataTableMercancias31(myMercanciasDataSet, myDocumentacionAduaneraDataSet, myGuiaIdentificacionDataSet, myCFDI_CartaPorte.CartaPorte31, comprobanteId, currentCartaPorteGuid)
                                 ParseToDataTablePropietario31(myPropietarioDataSet, myCFDI_CartaPorte.CartaPorte31, comprobanteId, currentCartaPorteGuid)
@@ -349,7 +349,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                     Descartar(myTransporteMaritimoDataSet, currentCartaPorteGuid, "ParentCpGuid")
                     Descartar(myTransporteFerroViarioDataSet, currentCartaPorteGuid, "ParentCpGuid")
                     Descartar(myTransporteFerroViarioCarroDataSet, currentCartaPorteGuid, "ParentCpGuid")
-                    Descartar(myTransporteAireoDataSet, currentCartaPorteGuid, "ParentCpGuid")
+                    Descartar(myTransporteAereoDataSet, currentCartaPorteGuid, "ParentCpGuid")
                     Descartar(myTransporteFederalDataSet, currentCartaPorteGuid, "ParentCpGuid")
                     Descartar(myMercanciasDataSet, currentCartaPorteGuid, "ParentCpGuid")
                     Descartar(myPropietarioDataSet, currentCartaPorteGuid, "ParentCpGuid")
@@ -477,11 +477,11 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
 
                     '*TRANSPORTE AEREO
                     System.IO.File.AppendAllText(Directorio & $"\Bitacora{Modulo.ToString()}.txt", "Aereo")
-                    For i As Integer = 0 To myTransporteAireoDataSet.HeaderTable.Rows.Count - 1 Step 1
-                        Dim relationedDocuments = myCPDataSet.HeaderTable.Select($"CpGuid='{myTransporteAireoDataSet.HeaderTable.Rows(i).Item("parentCpGuid")}'")
+                    For i As Integer = 0 To myTransporteAereoDataSet.HeaderTable.Rows.Count - 1 Step 1
+                        Dim relationedDocuments = myCPDataSet.HeaderTable.Select($"CpGuid='{myTransporteAereoDataSet.HeaderTable.Rows(i).Item("parentCpGuid")}'")
                         If relationedDocuments.Length > 0 Then
 
-                            myTransporteAireoDataSet.HeaderTable.Rows(i).Item("CartaPorteId") = relationedDocuments(0).Item("num_doc")
+                            myTransporteAereoDataSet.HeaderTable.Rows(i).Item("CartaPorteId") = relationedDocuments(0).Item("num_doc")
                         End If
 
                     Next
@@ -581,8 +581,8 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                     If myTransporteFerroViarioCarroDataSet.HeaderTable.Rows.Count > 0 Then
                         myTransporteFerroViarioCarroDataSet.Update()
                     End If
-                    If myTransporteAireoDataSet.HeaderTable.Rows.Count > 0 Then
-                        myTransporteAireoDataSet.Update()
+                    If myTransporteAereoDataSet.HeaderTable.Rows.Count > 0 Then
+                        myTransporteAereoDataSet.Update()
                     End If
                     If myTransporteFederalDataSet.HeaderTable.Rows.Count > 0 Then
                         myTransporteFederalDataSet.Update()
@@ -608,7 +608,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                     chkConn.CloseWithCommit()
                 Catch ex As Exception
 
-                    System.IO.File.AppendAllText(Directorio & $"\Bitacora{Modulo.ToString()}.txt", $"OCURRIO UN ERROR EN EL PROCESO DE iMPORTACION: {ex.Message.ToString}")
+                    System.IO.File.AppendAllText(Directorio & $"\Bitacora{Modulo.ToString()}.txt", $"OCURRIO UN ERROR EN EL PROCESO DE iMPORTACION: {ex.Message}")
                     ' The rollback runs only when SqlHelper still holds a connection set. After
                     ' it, the error is rethrown to the outer Catch, so the summary lines below are
                     ' not written.

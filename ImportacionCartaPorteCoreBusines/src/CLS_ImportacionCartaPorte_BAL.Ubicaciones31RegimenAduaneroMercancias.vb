@@ -46,7 +46,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                     ' Intermedio is true only for locations strictly between the first and the
                     ' last, by position in the array. With 4 locations, indices 2 and 3 are
                     ' intermediate. With 1 or 2 locations, none are.
-                    drCartaPorteUbicaciones("Intermedio") = CBool(If((ubicacionIndex > 1 And ubicacionIndex < ubicacionCount), 1, 0))
+                    drCartaPorteUbicaciones("Intermedio") = If(ubicacionIndex > 1 And ubicacionIndex < ubicacionCount, True, False)
                     drCartaPorteUbicaciones("DistanciaRecorrida") = item.DistanciaRecorrida
                     ' Every occurrence of "OR" and "DE" is removed, not only a leading one, so
                     ' "OR000001" becomes "000001". The goods transport rows strip origin and
@@ -65,7 +65,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                     drCartaPorteUbicaciones("RFC") = item.RFCRemitenteDestinatario
                     ' A location counts as foreign whenever it carries a non-blank foreign tax
                     ' registration number. No other field decides this flag.
-                    drCartaPorteUbicaciones("Extranjero") = CBool(If(String.IsNullOrWhiteSpace(item.NumRegIdTrib), 0, 1))
+                    drCartaPorteUbicaciones("Extranjero") = If(String.IsNullOrWhiteSpace(item.NumRegIdTrib), False, True)
                     ' The type's string form is stored in upper case, so comparisons against this
                     ' column must use upper-case text.
                     drCartaPorteUbicaciones("TipoUbicacion") = item.TipoUbicacion.ToString.ToUpper
@@ -115,7 +115,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
 #End Region
 
 
-#Region "Mercancia3.0"
+#Region "Mercancia1.0"
 
     ''' <summary>
     ''' Loads goods from the CartaPorte type into HeaderTable and their transported quantities into

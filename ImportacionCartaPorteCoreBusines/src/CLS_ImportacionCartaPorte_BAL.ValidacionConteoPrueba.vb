@@ -212,7 +212,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
             Dim bookCartaPorteTransporteMaritimo As New MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(MaritimoBook, "num_doc=0", "", True) With {.ConnectionString = Me.ConnectionString}
             Dim bookCartaPorteTransporteFerroviario As New MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(FerroviarioBook, "num_doc=0", "", True) With {.ConnectionString = Me.ConnectionString}
             Dim bookCartaPorteTransporteFerroviarioCarro As New MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(FerroviarioCarroBook, "num_doc=0", "", True) With {.ConnectionString = Me.ConnectionString}
-            Dim bookCartaPorteTransporteAereaoCarro As New MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(m_CartaPorteTransporteAereo_BAL.BookName, "num_doc=0") With {.ConnectionString = Me.ConnectionString}
+            Dim bookCartaPorteTransporteAereo As New MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(m_CartaPorteTransporteAereo_BAL.BookName, "num_doc=0") With {.ConnectionString = Me.ConnectionString}
             Dim bookCartaPorteAutoTransporteFederal As New MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(AutoTransporteBook, "num_doc=0", "", True) With {.ConnectionString = Me.ConnectionString}
             Dim bookMercancias As New MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(MercanciasBook, "num_doc=0", "", True) With {.ConnectionString = Me.ConnectionString}
             Dim bookPropietario As New MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(PropietarioBook, "num_doc=0", "", True) With {.ConnectionString = Me.ConnectionString}
@@ -220,7 +220,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
             Dim bookArrendatario As New MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(ArrendatarioBook, "num_doc=0", "", True) With {.ConnectionString = Me.ConnectionString}
             Dim bookOperador As New MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(OperadorBook, "num_doc=0", "", True) With {.ConnectionString = Me.ConnectionString}
             Dim bookPedimento As New MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(PedimentoBook, "num_doc=0", "", True) With {.ConnectionString = Me.ConnectionString}
-            Dim bookIdentificacions As New MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(IdentificacionBook, "num_doc=0", "", True) With {.ConnectionString = Me.ConnectionString}
+            Dim bookGuiasIdentificacion As New MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(IdentificacionBook, "num_doc=0", "", True) With {.ConnectionString = Me.ConnectionString}
 
 
             ' These extra columns let rows be traced back to the file that produced them. The
@@ -229,13 +229,13 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
             ' exact column names.
             bookOperador.HeaderTable.Columns.Add("ParentCpGuid")
             bookPedimento.HeaderTable.Columns.Add("ParentCpGuid")
-            bookIdentificacions.HeaderTable.Columns.Add("ParentCpGuid")
+            bookGuiasIdentificacion.HeaderTable.Columns.Add("ParentCpGuid")
             bookComplementoCartaPorte.HeaderTable.Columns.Add("CpGuid")
             bookCartaPorteUbicaciones.HeaderTable.Columns.Add("ParentCpGuid")
             bookCartaPorteTransporteMaritimo.HeaderTable.Columns.Add("ParentCpGuid")
             bookCartaPorteTransporteFerroviario.HeaderTable.Columns.Add("ParentCpGuid")
             bookCartaPorteTransporteFerroviarioCarro.HeaderTable.Columns.Add("ParentCpGuid")
-            bookCartaPorteTransporteAereaoCarro.HeaderTable.Columns.Add("ParentCpGuid")
+            bookCartaPorteTransporteAereo.HeaderTable.Columns.Add("ParentCpGuid")
             bookMercancias.HeaderTable.Columns.Add("ParentCpGuid")
             bookCartaPorteAutoTransporteFederal.HeaderTable.Columns.Add("ParentCpGuid")
             bookPropietario.HeaderTable.Columns.Add("ParentCpGuid")
@@ -260,9 +260,9 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                 Dim parentDocGuid As String = Guid.NewGuid.ToString
 
                 Try
-                    Dim own As String = My.Computer.FileSystem.ReadAllText(file)
-                    MsgBox(own)
-                    oCartaPorteInfo = oCartaPorte.GetCartaPorte(own)
+                    Dim content As String = My.Computer.FileSystem.ReadAllText(file)
+                    MsgBox(content)
+                    oCartaPorteInfo = oCartaPorte.GetCartaPorte(content)
 
                     ' Throwing here routes the file to the Catch. There it is counted as
                     ' unprocessed and any rows already added for it are discarded.
@@ -275,40 +275,40 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                     ' or "2.0" matches no Case and behaves the same way.
                     If Not String.IsNullOrWhiteSpace(oCartaPorteInfo.Version) Then
 
-                        Dim CantDecimalesMonto As Integer = 150
+                        Dim ComprobanteId As Integer = 150
 
                         Select Case oCartaPorteInfo.Version
 
                             Case "1.0"
-                                ParseToDataTableComplementoCartaPorte(bookComplementoCartaPorte, oCartaPorteInfo.CartaPorte10, CantDecimalesMonto, parentDocGuid)
-                                ParseToDataTableCartaPorteUbicaciones(bookCartaPorteUbicaciones, oCartaPorteInfo.CartaPorte10, CantDecimalesMonto, parentDocGuid)
-                                ParseToDataTableTransporteMaritimo(bookCartaPorteTransporteMaritimo, oCartaPorteInfo.CartaPorte10, CantDecimalesMonto, parentDocGuid)
+                                ParseToDataTableComplementoCartaPorte(bookComplementoCartaPorte, oCartaPorteInfo.CartaPorte10, ComprobanteId, parentDocGuid)
+                                ParseToDataTableCartaPorteUbicaciones(bookCartaPorteUbicaciones, oCartaPorteInfo.CartaPorte10, ComprobanteId, parentDocGuid)
+                                ParseToDataTableTransporteMaritimo(bookCartaPorteTransporteMaritimo, oCartaPorteInfo.CartaPorte10, ComprobanteId, parentDocGuid)
                                 ' The railroad parser fills two books at once: the railroad
                                 ' book and its car book.
-                                ParseToDataTableTransporteFerroViario(bookCartaPorteTransporteFerroviario, bookCartaPorteTransporteFerroviarioCarro, oCartaPorteInfo.CartaPorte10, CantDecimalesMonto, parentDocGuid)
-                                ParseToDataTableTransporteAereo(bookCartaPorteTransporteAereaoCarro, oCartaPorteInfo.CartaPorte10, CantDecimalesMonto, parentDocGuid)
-                                ParseToDataTableTransporteFederal(bookCartaPorteAutoTransporteFederal, oCartaPorteInfo.CartaPorte10, CantDecimalesMonto, parentDocGuid)
-                                ParseToDataTableMercancias(bookMercancias, oCartaPorteInfo.CartaPorte10, CantDecimalesMonto, parentDocGuid)
-                                ParseToDataTablePropietario(bookPropietario, oCartaPorteInfo.CartaPorte10, CantDecimalesMonto, parentDocGuid)
-                                ParseToDataTableOperador(bookOperador, oCartaPorteInfo.CartaPorte10, CantDecimalesMonto, parentDocGuid)
-                                ParseToDataTableNotificado(bookNotificado, oCartaPorteInfo.CartaPorte10, CantDecimalesMonto, parentDocGuid)
-                                ParseToDataTableArrendatario(bookArrendatario, oCartaPorteInfo.CartaPorte10, CantDecimalesMonto, parentDocGuid)
+                                ParseToDataTableTransporteFerroViario(bookCartaPorteTransporteFerroviario, bookCartaPorteTransporteFerroviarioCarro, oCartaPorteInfo.CartaPorte10, ComprobanteId, parentDocGuid)
+                                ParseToDataTableTransporteAereo(bookCartaPorteTransporteAereo, oCartaPorteInfo.CartaPorte10, ComprobanteId, parentDocGuid)
+                                ParseToDataTableTransporteFederal(bookCartaPorteAutoTransporteFederal, oCartaPorteInfo.CartaPorte10, ComprobanteId, parentDocGuid)
+                                ParseToDataTableMercancias(bookMercancias, oCartaPorteInfo.CartaPorte10, ComprobanteId, parentDocGuid)
+                                ParseToDataTablePropietario(bookPropietario, oCartaPorteInfo.CartaPorte10, ComprobanteId, parentDocGuid)
+                                ParseToDataTableOperador(bookOperador, oCartaPorteInfo.CartaPorte10, ComprobanteId, parentDocGuid)
+                                ParseToDataTableNotificado(bookNotificado, oCartaPorteInfo.CartaPorte10, ComprobanteId, parentDocGuid)
+                                ParseToDataTableArrendatario(bookArrendatario, oCartaPorteInfo.CartaPorte10, ComprobanteId, parentDocGuid)
 
                             ' Only version 2.0 passes the pedimento and identification books,
                             ' through the Mercancias parser. Version 1.0 files never add rows
                             ' to those two books.
                             Case "2.0"
-                                ParseToDataTableComplementoCartaPorte20(bookComplementoCartaPorte, oCartaPorteInfo.CartaPorte20, CantDecimalesMonto, parentDocGuid)
-                                ParseToDataTableCartaPorteUbicaciones20(bookCartaPorteUbicaciones, oCartaPorteInfo.CartaPorte20, CantDecimalesMonto, parentDocGuid)
-                                ParseToDataTableTransporteMaritimo20(bookCartaPorteTransporteMaritimo, oCartaPorteInfo.CartaPorte20, CantDecimalesMonto, parentDocGuid)
-                                ParseToDataTableTransporteFerroViario20(bookCartaPorteTransporteFerroviario, bookCartaPorteTransporteFerroviarioCarro, oCartaPorteInfo.CartaPorte20, CantDecimalesMonto, parentDocGuid)
-                                ParseToDataTableTransporteAereo20(bookCartaPorteTransporteAereaoCarro, oCartaPorteInfo.CartaPorte20, CantDecimalesMonto, parentDocGuid)
-                                ParseToDataTableAutoTransporte20(bookCartaPorteAutoTransporteFederal, oCartaPorteInfo.CartaPorte20, CantDecimalesMonto, parentDocGuid)
-                                ParseToDataTableMercancias20(bookMercancias, bookPedimento, bookIdentificacions, oCartaPorteInfo.CartaPorte20, CantDecimalesMonto, parentDocGuid)
-                                ParseToDataTablePropietario20(bookPropietario, oCartaPorteInfo.CartaPorte20, CantDecimalesMonto, parentDocGuid)
-                                ParseToDataTableOperador20(bookOperador, oCartaPorteInfo.CartaPorte20, CantDecimalesMonto, parentDocGuid)
-                                ParseToDataTableNotificado20(bookNotificado, oCartaPorteInfo.CartaPorte20, CantDecimalesMonto, parentDocGuid)
-                                ParseToDataTableArrendatario20(bookArrendatario, oCartaPorteInfo.CartaPorte20, CantDecimalesMonto, parentDocGuid)
+                                ParseToDataTableComplementoCartaPorte20(bookComplementoCartaPorte, oCartaPorteInfo.CartaPorte20, ComprobanteId, parentDocGuid)
+                                ParseToDataTableCartaPorteUbicaciones20(bookCartaPorteUbicaciones, oCartaPorteInfo.CartaPorte20, ComprobanteId, parentDocGuid)
+                                ParseToDataTableTransporteMaritimo20(bookCartaPorteTransporteMaritimo, oCartaPorteInfo.CartaPorte20, ComprobanteId, parentDocGuid)
+                                ParseToDataTableTransporteFerroViario20(bookCartaPorteTransporteFerroviario, bookCartaPorteTransporteFerroviarioCarro, oCartaPorteInfo.CartaPorte20, ComprobanteId, parentDocGuid)
+                                ParseToDataTableTransporteAereo20(bookCartaPorteTransporteAereo, oCartaPorteInfo.CartaPorte20, ComprobanteId, parentDocGuid)
+                                ParseToDataTableAutoTransporte20(bookCartaPorteAutoTransporteFederal, oCartaPorteInfo.CartaPorte20, ComprobanteId, parentDocGuid)
+                                ParseToDataTableMercancias20(bookMercancias, bookPedimento, bookGuiasIdentificacion, oCartaPorteInfo.CartaPorte20, ComprobanteId, parentDocGuid)
+                                ParseToDataTablePropietario20(bookPropietario, oCartaPorteInfo.CartaPorte20, ComprobanteId, parentDocGuid)
+                                ParseToDataTableOperador20(bookOperador, oCartaPorteInfo.CartaPorte20, ComprobanteId, parentDocGuid)
+                                ParseToDataTableNotificado20(bookNotificado, oCartaPorteInfo.CartaPorte20, ComprobanteId, parentDocGuid)
+                                ParseToDataTableArrendatario20(bookArrendatario, oCartaPorteInfo.CartaPorte20, ComprobanteId, parentDocGuid)
 
                         End Select
 
@@ -332,7 +332,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                     Descartar(bookCartaPorteTransporteMaritimo, parentDocGuid, "ParentCpGuid")
                     Descartar(bookCartaPorteTransporteFerroviario, parentDocGuid, "ParentCpGuid")
                     Descartar(bookCartaPorteTransporteFerroviarioCarro, parentDocGuid, "ParentCpGuid")
-                    Descartar(bookCartaPorteTransporteAereaoCarro, parentDocGuid, "ParentCpGuid")
+                    Descartar(bookCartaPorteTransporteAereo, parentDocGuid, "ParentCpGuid")
                     Descartar(bookCartaPorteAutoTransporteFederal, parentDocGuid, "ParentCpGuid")
                     Descartar(bookMercancias, parentDocGuid, "ParentCpGuid")
                     Descartar(bookPropietario, parentDocGuid, "ParentCpGuid")
@@ -343,7 +343,7 @@ Partial Public Class CLS_ImportacionCartaPorte_BAL
                     ' version 2.0 fills them. This way a failure at any stage leaves no orphan
                     ' rows.
                     Descartar(bookPedimento, parentDocGuid, "ParentCpGuid")
-                    Descartar(bookIdentificacions, parentDocGuid, "ParentCpGuid")
+                    Descartar(bookGuiasIdentificacion, parentDocGuid, "ParentCpGuid")
                 End Try
 
 

@@ -137,7 +137,7 @@ Namespace BusinessLayer
             cpBal.CreateSPUpdateImportadoControlImportacion()
             cpBal.CreateSPGetFolAct()
             CreateSPRepImpresa()
-            GetQRCode()
+            CreateSPGetQRCode()
         End Sub
         Private Sub VerifyReport()
             GetOrCreateReporteImportacionCartaPorte()
@@ -157,7 +157,7 @@ Namespace BusinessLayer
                 Dim bal As New CLS_MAESTRA
                 ' The header table name is looked up at run time and used only for the
                 ' gComprobantesEnc script; the other scripts get fixed book names.
-                Dim bookMaestra As String = bal.GetHeaderTableName("gComprobanteSATENC")
+                Dim bookComprobanteEnc As String = bal.GetHeaderTableName("gComprobanteSATENC")
 
                 If Not SqlHelper.StoreProcedureExists("usp_RPT_COMPROBANTE_CARTA_PORTE_SAT_Maestra") Then
                     ' Every script has <SISTEMA> replaced with "SAT", which gives the created
@@ -166,7 +166,7 @@ Namespace BusinessLayer
                 End If
 
                 If Not SqlHelper.StoreProcedureExists("usp_RPT_COMPROBANTE_CARTA_PORTE_SAT_gComprobantesEnc") Then
-                    SqlHelper.ExecuteNonQuery(My.Resources.usp_RPT_COMPROBANTE_CARTA_PORTE_gComprobantesEnc.Replace("<SISTEMA>", "SAT").Replace("<BOOKNAME>", bookMaestra).Replace("<SAT>", "SAT"), m_ConnectionString)
+                    SqlHelper.ExecuteNonQuery(My.Resources.usp_RPT_COMPROBANTE_CARTA_PORTE_gComprobantesEnc.Replace("<SISTEMA>", "SAT").Replace("<BOOKNAME>", bookComprobanteEnc).Replace("<SAT>", "SAT"), m_ConnectionString)
                 End If
 
                 If Not SqlHelper.StoreProcedureExists("usp_RPT_COMPROBANTE_CARTA_PORTE_SAT_gComprobantesDet") Then
@@ -207,7 +207,7 @@ Namespace BusinessLayer
                 Throw New Exception($"CreateSPRepImpresa: {ex.Message}")
             End Try
         End Sub
-        Public Sub GetQRCode()
+        Public Sub CreateSPGetQRCode()
             Try
                 Dim bal As New CLS_MAESTRA
                 Dim bookGetQRCode As String = bal.GetHeaderTableName("eFact_QRCode")
@@ -244,13 +244,13 @@ Namespace BusinessLayer
                 End With
 
                 Dim questions As New List(Of CLS_ReportQuestionInfo)
-                Dim questionTitulo = New CLS_ReportQuestionInfo()
+                Dim questionIds = New CLS_ReportQuestionInfo()
                 ' The only prompt is the document id list passed to the printed format.
-                questionTitulo.FilterName = "@gMaestraIds"
-                questionTitulo.FilterPrompt = "Num_Doc"
-                questionTitulo.FieldType = "TEXTO"
-                questionTitulo.CompareOperator = "="
-                questions.Add(questionTitulo)
+                questionIds.FilterName = "@gMaestraIds"
+                questionIds.FilterPrompt = "Num_Doc"
+                questionIds.FieldType = "TEXTO"
+                questionIds.CompareOperator = "="
+                questions.Add(questionIds)
 
                 ' ActualizarPorChk is not set in this method, so the save and the .rpt upload
                 ' depend on the value the fetched or new repInfo already has.
@@ -262,8 +262,6 @@ Namespace BusinessLayer
                 ' or 0 when nothing was saved.
                 If repInfo.Id > 0 Then
                     intReportId = repInfo.Id
-                Else
-                    intReportId = intReportId
                 End If
 
                 ' The .rpt file is attached to the report id under the dbCONF_REPORTES section. It
@@ -355,8 +353,6 @@ Namespace BusinessLayer
 
                 If repInfo.Id > 0 Then
                     intReportId = repInfo.Id
-                Else
-                    intReportId = intReportId
                 End If
 
                 repInfo = Nothing

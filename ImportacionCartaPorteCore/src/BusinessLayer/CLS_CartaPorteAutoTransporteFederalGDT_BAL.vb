@@ -16,7 +16,7 @@ Namespace BusinessLayer
 
             ' Replacing the base data-access object makes every inherited operation read and write
             ' the GDT tables instead.
-            m_CartaPorteAutotransporteFederal_DAL = New DataLayer.CLS_CartaPorteAutoTransporteFederalGDT_DAL
+            m_CartaPorteAutoTransporteFederal_DAL = New DataLayer.CLS_CartaPorteAutoTransporteFederalGDT_DAL
 
         End Sub
 

@@ -16,7 +16,7 @@ Namespace BusinessLayer
 
             ' Swapping the data-access object routes every inherited base-class operation to the
             ' GDT tables.
-            m_CartaporteUbicacion_DAL = New DataLayer.CLS_CartaporteUbicacionGDT_DAL
+            m_CartaPorteUbicacion_DAL = New DataLayer.CLS_CartaPorteUbicacionGDT_DAL
 
         End Sub
 

@@ -15,15 +15,15 @@ Public Class CLS_Comprobante_BAL
     ''' </summary>
     Public Function GetComprobante(ByVal UUID As String, Modulo As CLS_Enumeradores.eModuleName) As EntityObjects.CLS_Comprobante_Info
 
-        Dim oTDA As New DataLayer.CLS_Comprobante_DAL With {.ConnectionString = ConnectionString}
-        Return oTDA.GetComprobante(UUID, Modulo)
+        Dim ComprobanteDAL As New DataLayer.CLS_Comprobante_DAL With {.ConnectionString = ConnectionString}
+        Return ComprobanteDAL.GetComprobante(UUID, Modulo)
 
     End Function
 
     Public Function GetXMLComprobante(ByVal UUID As String, Modulo As CLS_Enumeradores.eModuleName) As String
 
-        Dim oTDA As New DataLayer.CLS_Comprobante_DAL With {.ConnectionString = ConnectionString}
-        Return oTDA.GetXMLComprobante(UUID, Modulo)
+        Dim ComprobanteDAL As New DataLayer.CLS_Comprobante_DAL With {.ConnectionString = ConnectionString}
+        Return ComprobanteDAL.GetXMLComprobante(UUID, Modulo)
 
     End Function
 

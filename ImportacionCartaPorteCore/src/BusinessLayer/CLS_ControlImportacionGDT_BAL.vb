@@ -25,10 +25,10 @@ Namespace BusinessLayer
 
             Try
 
-                Dim n As New MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
+                Dim maestra As New MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
                 ' Looked up for GMAESTRA; the result replaces the <TABLAMAESTRA> placeholder in
                 ' the template.
-                Dim pMaestra As String = n.GetHeaderTableName("GMAESTRA")
+                Dim tablaMaestra As String = maestra.GetHeaderTableName("GMAESTRA")
 
                 ' An existing procedure is left as is, so template edits take effect only after it
                 ' is dropped.
@@ -36,7 +36,7 @@ Namespace BusinessLayer
 
                     ' Each Replace fills one placeholder, e.g. <CONTROLIMPORTACION> becomes
                     ' CONTROLIMPORTACIONGDT; the filter text is inserted verbatim into the SQL.
-                    PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.usp_ValidAndInsertControlImportacion.Replace("<SATELITE>", "GUARDATA").Replace("<CONTROLIMPORTACION>", "CONTROLIMPORTACIONGDT").Replace("<UUID>", "UUID").Replace("<XML>", "XML").Replace("<FILTRO>", "AND TIPOCOMPROBANTE='INGRESO' OR TIPOCOMPROBANTE='TRASLADO'").Replace("<TABLAMAESTRA>", pMaestra), ConnectionString)
+                    PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.usp_ValidAndInsertControlImportacion.Replace("<SATELITE>", "GUARDATA").Replace("<CONTROLIMPORTACION>", "CONTROLIMPORTACIONGDT").Replace("<UUID>", "UUID").Replace("<XML>", "XML").Replace("<FILTRO>", "AND TIPOCOMPROBANTE='INGRESO' OR TIPOCOMPROBANTE='TRASLADO'").Replace("<TABLAMAESTRA>", tablaMaestra), ConnectionString)
 
 
                 End If
@@ -55,12 +55,12 @@ Namespace BusinessLayer
 
             Try
 
-                Dim n As New MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
-                Dim pMaestra As String = n.GetHeaderTableName("GMAESTRA")
+                Dim maestra As New MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
+                Dim tablaMaestra As String = maestra.GetHeaderTableName("GMAESTRA")
 
                 If Not PROCNASA.DataAccess.SqlHelper.StoreProcedureExists("usp_GetXMLGUARDATA") Then
 
-                    PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.usp_GetXML.Replace("<SATELITE>", "GUARDATA").Replace("<CONTROLIMPORTACION>", "CONTROLIMPORTACIONGDT").Replace("<XML>", "XML").Replace("<UUID>", "UUID").Replace("<TABLAMAESTRA>", pMaestra), ConnectionString)
+                    PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.usp_GetXML.Replace("<SATELITE>", "GUARDATA").Replace("<CONTROLIMPORTACION>", "CONTROLIMPORTACIONGDT").Replace("<XML>", "XML").Replace("<UUID>", "UUID").Replace("<TABLAMAESTRA>", tablaMaestra), ConnectionString)
 
 
                 End If

@@ -27,7 +27,7 @@ Public Class CLS_Guardata
     ''' Read once when the instance is created; every procedure script in this class runs against
     ''' this connection.
     ''' </summary>
-    Dim m_ConnectionString As Object = Global.LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
+    Dim m_ConnectionString As String = Global.LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
 
     ''' <summary>
     ''' Used both as the subset's code and as its title.
@@ -154,7 +154,7 @@ Public Class CLS_Guardata
         oCLSControlImportacion.CreateSPUpdateImportadoControlImportacion()
         oCLSControlImportacion.CreateSPGetFolAct() 'consultar el folio actual
         CreateSPRepImpresa()
-        GetQRCode()
+        CreateSPGetQRCode()
     End Sub
 
     Public Sub CreateSPRepImpresa()
@@ -208,7 +208,7 @@ Public Class CLS_Guardata
 
     End Sub
 
-    Public Sub GetQRCode()
+    Public Sub CreateSPGetQRCode()
 
         Try
             Dim m_eFact_QRCodeTableName As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName("eFact_QRCode")
@@ -267,11 +267,11 @@ Public Class CLS_Guardata
     Public Function GetOrCreateReporteCP_IMPORT() As Integer
         Try
             Dim m_ReportId As Integer = 0
-            Dim m_ReportNAme As String = "CP_IMPORTGDT"
+            Dim m_ReportName As String = "CP_IMPORTGDT"
             Dim oCLS_MAESTRA As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA()
             Dim m_GMAESTRATableName As String = oCLS_MAESTRA.GetHeaderTableName("GMAESTRA")
             Dim m_REPBAL As New CLS_ReportBAL
-            Dim m_REPINFO As CLS_ReportInfo = m_REPBAL.GetReport(m_ReportNAme)
+            Dim m_REPINFO As CLS_ReportInfo = m_REPBAL.GetReport(m_ReportName)
             Dim sqlStmt As String = My.Resources.CP_IMPORTGDT
             ' The master table name is resolved at run time and replaces <BOOKNAME> in the report
             ' SQL.
@@ -283,7 +283,7 @@ Public Class CLS_Guardata
                 m_REPINFO = New CLS_ReportInfo
             End If
             With m_REPINFO
-                .Name = m_ReportNAme
+                .Name = m_ReportName
                 .Description = "COMPROBANTES CON CARTAPORTE GDT"
                 .ReportType = CLS_ReportInfo.eReportType.Report
                 .SQLStatement = sqlStmt
@@ -338,8 +338,6 @@ Public Class CLS_Guardata
                 ' by Save.
                 If .Id > 0 Then
                     m_ReportId = .Id
-                Else
-                    m_ReportId = m_ReportId
                 End If
             End With
             Return m_ReportId
@@ -557,16 +555,16 @@ Public Class CLS_Guardata
     Public Sub GetOrCreateReporteImportacionCartaPorte()
         Try
             Dim m_ReportId As Integer = 0
-            Dim m_ReportNAme As String = "ImportacionCartaPorteGDT"
+            Dim m_ReportName As String = "ImportacionCartaPorteGDT"
             Dim m_REPBAL As New CLS_ReportBAL
-            Dim m_REPINFO As CLS_ReportInfo = m_REPBAL.GetReport(m_ReportNAme)
+            Dim m_REPINFO As CLS_ReportInfo = m_REPBAL.GetReport(m_ReportName)
             Dim sqlStmt As String = "select 1"
 
             If m_REPINFO Is Nothing OrElse m_REPINFO.Id <= 0 Then
                 m_REPINFO = New CLS_ReportInfo
             End If
             With m_REPINFO
-                .Name = m_ReportNAme
+                .Name = m_ReportName
                 .Description = "Representacion Impresa"
                 .ReportType = CLS_ReportInfo.eReportType.Report
                 .SQLStatement = sqlStmt
@@ -592,8 +590,6 @@ Public Class CLS_Guardata
 
                 If .Id > 0 Then
                     m_ReportId = .Id
-                Else
-                    m_ReportId = m_ReportId
                 End If
             End With
 

@@ -27,7 +27,7 @@ Public Class CLS_ValidaNet
     Public Const m_AssemblyName As String = "ValidaNet"
 
     Private Const m_AssemblyDescription As String = ""
-    Private Const m_DefaultGuardataExe As String = "ValidaNEt.exe"
+    Private Const m_DefaultValidaNetExe As String = "ValidaNEt.exe"
 
     Private m_ConnectionString As String
 
@@ -144,8 +144,8 @@ Public Class CLS_ValidaNet
         End If
 
         ' Default pagination is verified before the subset and procedures are set up.
-        Dim oCLS_ImportacionPaginadoBAL = New CLS_ControlPaginado_BAL
-        oCLS_ImportacionPaginadoBAL.VerifyDefaultPaginado()
+        Dim oCLS_ControlPaginado_BAL = New CLS_ControlPaginado_BAL
+        oCLS_ControlPaginado_BAL.VerifyDefaultPaginado()
         VerifySubConjuntos()
         VerifyStoreProcedure()
         VerifyReport()
@@ -157,7 +157,7 @@ Public Class CLS_ValidaNet
         oControlImportacion.CreateSPGetXML()
         oControlImportacion.CreateSPUpdateImportadoControlImportacion()
         oControlImportacion.CreateSPGetFolAct()
-        GetQRCode()
+        CreateSPGetQRCode()
         CreateSPRepImpresa()
     End Sub
 
@@ -283,7 +283,7 @@ Public Class CLS_ValidaNet
             Throw New Exception(String.Format("CreateSPRepImpresa: {0}", ex.Message))
         End Try
     End Sub
-    Public Sub GetQRCode()
+    Public Sub CreateSPGetQRCode()
         Try
             Dim HeaderBookNameQR As String
             HeaderBookNameQR = New CLS_MAESTRA().GetHeaderTableName("eFact_QRCode")
@@ -328,16 +328,16 @@ Public Class CLS_ValidaNet
         info.SourceId = GetOrCreateReporteCP_IMPORT()
         info.SourceType = CLS_SubsetInfo.eSubSetSourceType.REPORTE
 
-        Dim OsubsetId As Integer = oSubSetDB.Save(info)
-        CreateOptionProcesDefaultSubset(OsubsetId)
-        Savelayout(OsubsetId)
-        Return OsubsetId
+        Dim intSubSetId As Integer = oSubSetDB.Save(info)
+        CreateOptionProcesDefaultSubset(intSubSetId)
+        Savelayout(intSubSetId)
+        Return intSubSetId
 
     End Function
     Public Function GetOrCreateReporteCP_IMPORT() As Integer
         Try
             Dim result As Integer = 0
-            Dim CP_IMPORT As String = "CP_IMPORTVAL"
+            Dim repName As String = "CP_IMPORTVAL"
 
             'Obtener el nombre de las tablas. 
             Dim oMaestraDAC As New CLS_MAESTRA()
@@ -345,7 +345,7 @@ Public Class CLS_ValidaNet
             Dim BookNameHead2 As String = oMaestraDAC.GetHeaderTableName("eFact_OperType")
 
             Dim oReportDB As New InternalBooks.CLS_ReportBAL()
-            Dim oReportInfo As CLS_ReportInfo = oReportDB.GetReport(CP_IMPORT)
+            Dim oReportInfo As CLS_ReportInfo = oReportDB.GetReport(repName)
 
             Dim SQL_STATEMENT As String = My.Resources.CP_IMPORTVAL
             ' "<TABLENAME>" is not a substring of "<TABLENAME2>", so replacing it first leaves
@@ -354,7 +354,7 @@ Public Class CLS_ValidaNet
 
             If oReportInfo Is Nothing OrElse oReportInfo.Id <= 0 Then oReportInfo = New CLS_ReportInfo
             With oReportInfo
-                .Name = CP_IMPORT
+                .Name = repName
                 .Description = "COMPROBANTES CON CARTAPORTE VAL"
                 .ReportType = CLS_ReportInfo.eReportType.GENERIC
                 .SQLStatement = SQL_STATEMENT
@@ -399,8 +399,6 @@ Public Class CLS_ValidaNet
                 ' An existing report keeps its own Id. A new one takes the value returned by Save.
                 If .Id > 0 Then
                     result = .Id
-                Else
-                    result = result
                 End If
             End With
 
@@ -553,7 +551,7 @@ Public Class CLS_ValidaNet
             ' executable's folder.
             Dim folderPath As String = Path.Combine(Environment.CurrentDirectory, "ImpCPTmp")
             Dim filename As String = String.Format("{0}_{1}.PNG", btn, DateTime.Now.ToString("yyyyMMddHHmmss"))
-            Dim fullfilenName As String = Path.Combine(folderPath, filename)
+            Dim fullFileName As String = Path.Combine(folderPath, filename)
 
             If Not Directory.Exists(folderPath) Then
                 Directory.CreateDirectory(folderPath)
@@ -561,16 +559,16 @@ Public Class CLS_ValidaNet
 
             Select Case btn
                 Case "BtnVerRPT"
-                    My.Resources.Documents_Search.Save(fullfilenName)
+                    My.Resources.Documents_Search.Save(fullFileName)
                 Case "BtnVerXML"
-                    My.Resources.XML_Data_2.Save(fullfilenName)
+                    My.Resources.XML_Data_2.Save(fullFileName)
                 Case "BtnExpXML"
-                    My.Resources.ExportXML.Save(fullfilenName)
+                    My.Resources.ExportXML.Save(fullFileName)
                 Case "BtnExpPDF"
-                    My.Resources.PDF.Save(fullfilenName)
+                    My.Resources.PDF.Save(fullFileName)
             End Select
 
-            Return fullfilenName
+            Return fullFileName
         Catch ex As Exception
             Throw New Exception("GetResourceIcon_Path: " & ex.Message, ex)
         End Try
@@ -582,16 +580,16 @@ Public Class CLS_ValidaNet
     Public Sub GetOrCreateReporteImportacionCartaPorte()
         Try
             Dim result As Integer = 0
-            Dim CP_IMPORT As String = "ImportacionCartaPorteVAL"
+            Dim repName As String = "ImportacionCartaPorteVAL"
 
             Dim oReportDB As New CLS_ReportBAL()
-            Dim oReportInfo As CLS_ReportInfo = oReportDB.GetReport(CP_IMPORT)
+            Dim oReportInfo As CLS_ReportInfo = oReportDB.GetReport(repName)
 
             Dim SQL_STATEMENT As String = "select 1"
 
             If oReportInfo Is Nothing OrElse oReportInfo.Id <= 0 Then oReportInfo = New CLS_ReportInfo
             With oReportInfo
-                .Name = CP_IMPORT
+                .Name = repName
                 .Description = "Representacion Impresa"
                 .ReportType = CLS_ReportInfo.eReportType.GENERIC
                 .SQLStatement = SQL_STATEMENT
@@ -608,8 +606,6 @@ Public Class CLS_ValidaNet
                 If .ActualizarPorChk Then result = oReportDB.Save(oReportInfo, oFilters)
                 If .Id > 0 Then
                     result = .Id
-                Else
-                    result = result
                 End If
             End With
 

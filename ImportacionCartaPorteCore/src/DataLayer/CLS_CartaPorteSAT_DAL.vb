@@ -2,8 +2,8 @@ Imports CartaPorteCore.DataLayer
 
 Namespace DataLayer
 
-    ' SAT copies of the sections that have no SAT data access of their own yet: the base BookName
-    ' followed by "SAT", like the other SAT classes.
+    ' SAT copies of the sections that have no file of their own: the base BookName followed by
+    ' "SAT", like the other SAT classes.
 
     Public Class CLS_ComplementoCartaPorteSAT_DAL
         Inherits CLS_ComplementoCartaPorte_DAL
